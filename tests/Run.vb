@@ -1,0 +1,39 @@
+Imports System.Diagnostics
+Imports System.IO
+
+''' <summary>
+''' Starts a program of the output folder under Mono, as the README's start commands do.
+''' </summary>
+Public Module Run
+    Public ReadOnly BinDir As String = Path.GetDirectoryName(GetType(Run).Assembly.Location)
+
+    Public Function Program(exe As String, args As String, Optional workDir As String = "/") As String
+        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(BinDir, exe) & """ " & args) With {
+            .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardInput = True,
+            .WorkingDirectory = workDir}
+        psi.EnvironmentVariables("MONO_IOMAP") = "all"
+        psi.EnvironmentVariables("COMSPEC") = Path.Combine(BinDir, "cmd")
+        psi.EnvironmentVariables("LD_LIBRARY_PATH") = BinDir
+        Using p = Process.Start(psi)
+            p.StandardInput.Close()
+            Dim sOut = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+            Return sOut
+        End Using
+    End Function
+
+    Public Function NewTempDir() As String
+        Dim sDir = Path.Combine(Path.GetTempPath(), "msarc-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(sDir)
+        Return sDir
+    End Function
+
+    ''' <summary>Waits up to 10 s for a file that a started command writes.</summary>
+    Public Function WaitForFile(sFile As String) As Boolean
+        For i = 1 To 100
+            If File.Exists(sFile) Then Return True
+            Threading.Thread.Sleep(100)
+        Next
+        Return False
+    End Function
+End Module
