@@ -32,6 +32,12 @@ Public Class SSUtils
     Public Const S_OK As Long = 0
     Public Const S_FALSE As Long = 1
 
+    Public Const DblVbNewLine As String = vbNewLine & vbNewLine
+    ''' <summary>
+    ''' Replace's Start argument where the code passes it in the Compare position: start at 1.
+    ''' </summary>
+    Public Const vbText As Integer = CompareMethod.Text
+
     Public Declare Function ShellExecute Lib "shell32.dll" Alias "ShellExecuteA" (ByVal hwnd As Integer, ByVal lpOperation As String, ByVal lpFile As String, ByVal lpParameters As String, ByVal lpDirectory As String, ByVal nShowCmd As Integer) As Long
     Public Declare Function lstrlenW Lib "kernel32"  (ByVal lpString As Long) As Long
     Public Declare Function SHGetFolderPath Lib "shfolder.dll" Alias "SHGetFolderPathA" (ByVal hwndOwner As Long, ByVal nFolder As Long, ByVal hToken As Long, ByVal dwReserved As Long, ByVal lpszPath As String) As Long

@@ -513,7 +513,7 @@ Public Class frmMsAccessRepairCompact
 
                         ' AndAlso keeps MakeBackup from running after a failed workgroup check.
                         ' The result message is shown only when MakeBackup returns True.
-                        If True = bContinue AndAlso True = MSARC.MakeBackup(txtSourceFilename.Text, txtDestinationFolder.Text, chkCreateBkupAfter.Checked, chkCreateZipAfter.Checked, chkUseDBPassword.Checked,
+                        If True = bContinue AndAlso True = MSARC.BackupAndCompactDB(txtSourceFilename.Text, txtDestinationFolder.Text, chkCreateBkupAfter.Checked, chkCreateZipAfter.Checked, chkUseDBPassword.Checked,
                                                txtDBPassword.Text, chkUseWkgrpSecurity.Checked, txtWkgrpInfoFile.Text, txtDBUsername.Text, txtDBUserPassword.Text,
                                                sQueryResult, sQueryCl, sQueryClCombined, chkDateOnPrefix.Checked, bShowMessages) Then
                             ShowRepairCompactMsg(sQueryResult, sQueryCl, sQueryClCombined, bShowMessages)

@@ -24,6 +24,17 @@ Public Module vbEnums
         EX_INVALID_PATH = 18
     End Enum
 
+    ''' <summary>
+    ''' Sources of a machine key, in the order GetUniqueMachineKey() tries them (0 to 4).
+    ''' </summary>
+    Public Enum enumUniqueMachineKey
+        UMK_DIG_PROD_ID = 0
+        UMK_PROD_ID = 1
+        UMK_PROC_ID = 2
+        UMK_MAC_ADDR = 3
+        UMK_MACHINE_NAME = 4
+    End Enum
+
     'Replacement utility string comparison types
     Public Enum enumCompareType
         ''' <summary>

@@ -3,8 +3,8 @@ Imports System.Threading                     'for "Thread"
 Imports System.Text                          'for "StringBuilder"
 Imports System.Data                          'for "ConnectionState"
 
-Imports DalvoVel.DalvoVel
-Imports DalvoVel.DalvoVelSysMgmt
+Imports MsAccessRepairCompactConsole.SSUtils
+Imports MsAccessRepairCompactConsole.SSUtilsSysMgmt
 
 Imports ICSharpCode.SharpZipLib.Zip
 Imports ICSharpCode.SharpZipLib.Checksums
@@ -109,14 +109,14 @@ Public Class MSARCIni
                         ByVal sWkgrpInfoFile As String, _
                         ByVal bCheckDAO As Boolean)
 
-        Dim oDalvoVelCryptoPWDB As DalvoVelCrypto = Nothing
-        Dim oDalvoVelCryptoUNWG As DalvoVelCrypto = Nothing
-        Dim oDalvoVelCryptoPWWG As DalvoVelCrypto = Nothing
+        Dim oDalvoVelCryptoPWDB As SSUtilsCrypto = Nothing
+        Dim oDalvoVelCryptoUNWG As SSUtilsCrypto = Nothing
+        Dim oDalvoVelCryptoPWWG As SSUtilsCrypto = Nothing
 
         ' Each credential has its own key/IV pair. IniRead must use the same pair for the same
         ' field, or decryption fails and the field comes back blank.
         Try
-            oDalvoVelCryptoPWDB = New DalvoVelCrypto(INI_PP_PWDB, INI_VR_PWDB)
+            oDalvoVelCryptoPWDB = New SSUtilsCrypto(INI_PP_PWDB, INI_VR_PWDB)
             ' An empty value is not encrypted and is stored as an empty entry, which IniRead
             ' returns as empty.
             If sDBPassword <> "" Then
@@ -133,7 +133,7 @@ Public Class MSARCIni
         End Try
 
         Try
-            oDalvoVelCryptoUNWG = New DalvoVelCrypto(INI_PP_UNWG, INI_VR_UNWG)
+            oDalvoVelCryptoUNWG = New SSUtilsCrypto(INI_PP_UNWG, INI_VR_UNWG)
             If sDBUsername <> "" Then
                 sDBUsername = oDalvoVelCryptoUNWG.Encrypt(sDBUsername)
             End If
@@ -147,7 +147,7 @@ Public Class MSARCIni
         End Try
 
         Try
-            oDalvoVelCryptoPWWG = New DalvoVelCrypto(INI_PP_PWWG, INI_VR_PWWG)
+            oDalvoVelCryptoPWWG = New SSUtilsCrypto(INI_PP_PWWG, INI_VR_PWWG)
             If sDBUserPassword <> "" Then
                 sDBUserPassword = oDalvoVelCryptoPWWG.Encrypt(sDBUserPassword)
             End If
@@ -220,12 +220,12 @@ Public Class MSARCIni
         ' False.
         bCheckDAO = ReadBoolean("Windows App", "CheckDAO", True)
 
-        Dim oDalvoVelCryptoPWDB As DalvoVelCrypto = Nothing
-        Dim oDalvoVelCryptoUNWG As DalvoVelCrypto = Nothing
-        Dim oDalvoVelCryptoPWWG As DalvoVelCrypto = Nothing
+        Dim oDalvoVelCryptoPWDB As SSUtilsCrypto = Nothing
+        Dim oDalvoVelCryptoUNWG As SSUtilsCrypto = Nothing
+        Dim oDalvoVelCryptoPWWG As SSUtilsCrypto = Nothing
 
         Try
-            oDalvoVelCryptoPWDB = New DalvoVelCrypto(INI_PP_PWDB, INI_VR_PWDB)
+            oDalvoVelCryptoPWDB = New SSUtilsCrypto(INI_PP_PWDB, INI_VR_PWDB)
             ' A blank entry stays blank and skips decryption.
             If sDBPassword <> "" Then
                 sDBPassword = oDalvoVelCryptoPWDB.Decrypt(sDBPassword)
@@ -240,7 +240,7 @@ Public Class MSARCIni
         End Try
 
         Try
-            oDalvoVelCryptoUNWG = New DalvoVelCrypto(INI_PP_UNWG, INI_VR_UNWG)
+            oDalvoVelCryptoUNWG = New SSUtilsCrypto(INI_PP_UNWG, INI_VR_UNWG)
             If sDBUsername <> "" Then
                 sDBUsername = oDalvoVelCryptoUNWG.Decrypt(sDBUsername)
             End If
@@ -253,7 +253,7 @@ Public Class MSARCIni
         End Try
 
         Try
-            oDalvoVelCryptoPWWG = New DalvoVelCrypto(INI_PP_PWWG, INI_VR_PWWG)
+            oDalvoVelCryptoPWWG = New SSUtilsCrypto(INI_PP_PWWG, INI_VR_PWWG)
             If sDBUserPassword <> "" Then
                 sDBUserPassword = oDalvoVelCryptoPWWG.Decrypt(sDBUserPassword)
             End If

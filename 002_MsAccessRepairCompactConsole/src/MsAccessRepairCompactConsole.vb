@@ -6,8 +6,8 @@ Imports System.Threading
 imports ADODB 'Import Preferred ADO library
 imports ADOX 'Import Preferred ADOX library
 
-Imports DalvoVel.DalvoVel
-Imports DalvoVel.DalvoVelADO
+Imports MsAccessRepairCompactConsole.SSUtils
+Imports MsAccessRepairCompactConsole.SSUtilsADO
 
 Module MsAccessRepairCompactConsole
 
@@ -123,7 +123,7 @@ Module MsAccessRepairCompactConsole
       (MsAccessRepairCompactDB.CheckSourceFileLDB(sSrcFilename, bDeleteLockFile, bHasErrors) = 0) AndAlso _
       (MsAccessRepairCompactDB.CheckDestinationFolder(sDstFolder, bHasErrors) = 0) AndAlso _
       ((bUseWkgrpSecurity = False) OrElse (MsAccessRepairCompactDB.CheckWkgrpInfoFile(sWkgrpInfoFile, bHasErrors) = 0)) AndAlso _
-      (MsAccessRepairCompactDB.RepairCompact(sSrcFilename, _
+      (MsAccessRepairCompactDB.BackupAndCompactDB(sSrcFilename, _
                               sDstFolder, _
                               bCreateBackupAfter, _
                               bCreateZipAfter, _

@@ -1,4 +1,4 @@
-Imports DalvoVel.DalvoVel
+Imports MsAccessRepairCompactConsole.SSUtils
 
 ''' <summary>
 ''' Round-trip check: write settings with encrypted credentials, clear the locals, read them back

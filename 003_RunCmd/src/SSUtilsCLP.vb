@@ -3,11 +3,6 @@ Option Strict On
 
 Imports Microsoft.VisualBasic
 
-Public Enum enumParseCommandLine
-    pclNone
-    pclCommandLineArgs
-    pclCommandLinePairs
-End Enum
 ''' <summary>
 ''' Holds the argument list, raw or stripped, and a name/value dictionary with lowercase keys when
 ''' pairs are parsed.

@@ -1,0 +1,5 @@
+Public Enum enumParseCommandLine
+    pclNone
+    pclCommandLineArgs
+    pclCommandLinePairs
+End Enum
