@@ -37,3 +37,17 @@ Public Module Run
         Return False
     End Function
 End Module
+
+''' <summary>
+''' Files shaped like Access databases: the header that the engine stand-in reads.
+''' </summary>
+Public Module AccessFiles
+    Public Function Make(sFile As String, Optional sSignature As String = "Standard Jet DB", Optional bVersion As Byte = 1) As String
+        Dim aData(2047) As Byte
+        Call New Random().NextBytes(aData)
+        Text.Encoding.ASCII.GetBytes(sSignature).CopyTo(aData, 4)
+        aData(&H14) = bVersion
+        IO.File.WriteAllBytes(sFile, aData)
+        Return sFile
+    End Function
+End Module

@@ -2,7 +2,13 @@ Imports System.IO
 Imports Xunit
 
 Public Class RunCmdTests
+    Implements IDisposable
+
     Private ReadOnly m_Dir As String = NewTempDir()
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(m_Dir, True)
+    End Sub
 
     Private Function WriteCommandFile(sName As String, sText As String) As String
         Dim sFile = Path.Combine(m_Dir, sName)
