@@ -6,7 +6,7 @@
 void *ShellExecuteA(int hwnd, const char *operation, const char *file, const char *parameters,
                     const char *directory, int show)
 {
-    printf("ShellExecute stand-in: %s %s%s%s\n", operation ? operation : "open", file ? file : "",
+    printf("ShellExecute stand-in: %s %s%s%s\n", operation && *operation ? operation : "open", file ? file : "",
            parameters ? " " : "", parameters ? parameters : "");
     fflush(stdout);
     return (void *)42;

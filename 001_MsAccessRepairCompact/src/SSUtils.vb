@@ -596,7 +596,9 @@ Public Class SSUtils
         ' Quotes keep a path with spaces as one argument.
         Dim sArg As String = """" & sFilename & """"
 
-        OpenLocFile = ShellExecute(0&, Nothing, sArg, Nothing, Nothing, vbNormalFocus)
+        ' Empty strings, not Nothing: Mono's marshaling of Declare strings throws after the call
+        ' for a Nothing argument. An empty verb is the default verb, as Nothing is.
+        OpenLocFile = ShellExecute(0&, "", sArg, "", "", vbNormalFocus)
     End Function
 
     'Open App with args

@@ -373,7 +373,7 @@ Public Class frmMsAccessRepairCompact
         Dim MSARC As New MsAccessRepairCompactDB(IniFilename)
 
         Try
-            Me.Text = GetAppNameAndVersion(False) & ", " & Path.GetFileName(IniFilename)
+            Me.Text = SSUtils.GetAppNameAndVersion(False) & ", " & Path.GetFileName(IniFilename)
             LogFileWrite("*****  Using INI file: " & Bracketed(IniFilename), True, True, True, True, "", True, False)
             IniSettingsClear()
 
