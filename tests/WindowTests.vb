@@ -59,16 +59,16 @@ Public Class WindowTests
         ' Known limit under Mono: the Finally's ReleaseComObject on the folder the service handed
         ' out throws after the task is registered.
         Record.Exception(Sub() SSUtilsTaskScheduler.TaskSchedulerCreate("me", "secret pw", "host", "MSARC daily.ini", "MSARC Console backup", New Date(2026, 1, 2, 3, 4, 0),
-            "/opt/MsAccessRepairCompactConsole.exe", "/opt/", "/ini = ""daily.ini""", 1, "\", True,
+            "/opt/MsAccessRepairCompactConsole.exe", "/opt/", "/ini=""daily.ini""", 1, "\", True,
             TaskScheduler._TASK_ACTION_TYPE.TASK_ACTION_EXEC, TaskScheduler._TASK_LOGON_TYPE.TASK_LOGON_PASSWORD,
             TaskScheduler._TASK_TRIGGER_TYPE2.TASK_TRIGGER_DAILY, TaskScheduler._TASK_INSTANCES_POLICY.TASK_INSTANCES_IGNORE_NEW,
             TaskScheduler._TASK_CREATION.TASK_CREATE_OR_UPDATE, TaskScheduler._TASK_LOGON_TYPE.TASK_LOGON_INTERACTIVE_TOKEN_OR_PASSWORD,
             False, False, False))
         Dim sText = File.ReadAllText(Path.Combine(m_Dir, "MSARC daily.ini.txt"))
         Assert.Contains("ActionPath=""/opt/MsAccessRepairCompactConsole.exe""", sText)
-        Assert.Contains("Arguments=/ini = ""daily.ini""", sText)
+        Assert.Contains("Arguments=/ini=""daily.ini""", sText)
         Assert.Contains("DaysInterval=1", sText)
-        Assert.Contains("StartBoundary=2026-01-02T03:04:00", sText)
+        Assert.Contains("StartBoundary=2026-01-02T03:04:00" & Now.ToString("zzz") & vbLf, sText)
         Assert.DoesNotContain("secret pw", sText)
     End Sub
 End Class

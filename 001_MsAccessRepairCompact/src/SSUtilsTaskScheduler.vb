@@ -71,9 +71,8 @@ Public Module SSUtilsTaskScheduler
             objTaskTrigger = objTask.Triggers.Create(enumHowOften)
 
             ' Set the task start time.
-            sStartTime = dtStartTime.ToString("yyyy-MM-ddTHH:mm:ss" & _
-                System.TimeZone.CurrentTimeZone.GetUtcOffset( _
-                Now()).ToString.Substring(0, 6))
+            sStartTime = dtStartTime.ToString("yyyy-MM-ddTHH:mm:ss") & _
+                Now().ToString("zzz")
             ' Local time is followed by the UTC offset at the moment of the call, e.g.
             ' "T02:30:00-05:00" for 2:30 AM at five hours behind UTC.
             objTaskTrigger.StartBoundary = sStartTime

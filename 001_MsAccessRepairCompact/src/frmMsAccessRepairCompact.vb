@@ -344,6 +344,7 @@ Public Class frmMsAccessRepairCompact
         txtAltFilenamePrefix.Text = ""
         txtDestinationFolder.Text = ""
         chkDeleteLockFile.Checked = False
+        chkDateOnPrefix.Checked = False
         chkCreateBkupAfter.Checked = True
         chkCreateZipAfter.Checked = False
         chkUseWkgrpSecurity.Checked = False
@@ -704,7 +705,7 @@ Public Class frmMsAccessRepairCompact
 
                     ' Create the Task Scheduler Task
                     sTaskWorkDir = SSUtilsForms.GetAppFullPath().Replace("MsAccessRepairCompact.exe", "")
-                    sTaskArguments = "/ini = """ & sFilename2 & """"
+                    sTaskArguments = "/ini=""" & sFilename2 & """"
 
                     ' Create-or-update means registering under an existing task name replaces that
                     ' task instead of failing.
