@@ -7,9 +7,8 @@ Imports MsAccessRepairCompactConsole
 ''' The console program's job, and the rules it rests on, through 002's own code.
 ''' </summary>
 Public Class ConsoleTests
-    Implements IDisposable
+    Inherits TempDirTest
 
-    Private ReadOnly m_Dir As String = NewTempDir()
     Private ReadOnly m_Dst As String = Path.Combine(m_Dir, "dst")
     Private ReadOnly m_Date As String = Date.Today.ToString("yyyyMMdd")
 
@@ -17,10 +16,6 @@ Public Class ConsoleTests
         Directory.CreateDirectory(m_Dst)
         ' The log goes to the data folder, which the setup makes.
         Directory.CreateDirectory(SSUtils.GetDataDir())
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Directory.Delete(m_Dir, True)
     End Sub
 
     <Fact>

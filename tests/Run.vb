@@ -22,12 +22,6 @@ Public Module Run
         End Using
     End Function
 
-    Public Function NewTempDir() As String
-        Dim sDir = Path.Combine(Path.GetTempPath(), "msarc-" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(sDir)
-        Return sDir
-    End Function
-
     ''' <summary>Waits up to 10 s for a file that a started command writes.</summary>
     Public Function WaitForFile(sFile As String) As Boolean
         For i = 1 To 100
@@ -51,3 +45,16 @@ Public Module AccessFiles
         Return sFile
     End Function
 End Module
+
+''' <summary>
+''' A test class with a temporary folder of its own for each test, removed afterwards.
+''' </summary>
+Public MustInherit Class TempDirTest
+    Implements IDisposable
+
+    Protected ReadOnly m_Dir As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "msarc-" & Guid.NewGuid().ToString("N"))).FullName
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(m_Dir, True)
+    End Sub
+End Class

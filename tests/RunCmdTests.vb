@@ -2,13 +2,7 @@ Imports System.IO
 Imports Xunit
 
 Public Class RunCmdTests
-    Implements IDisposable
-
-    Private ReadOnly m_Dir As String = NewTempDir()
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Directory.Delete(m_Dir, True)
-    End Sub
+    Inherits TempDirTest
 
     Private Function WriteCommandFile(sName As String, sText As String) As String
         Dim sFile = Path.Combine(m_Dir, sName)

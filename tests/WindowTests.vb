@@ -6,16 +6,10 @@ Imports MsAccessRepairCompact
 ''' What the window program's menus call, as the form calls it, beyond the console's tests.
 ''' </summary>
 Public Class WindowTests
-    Implements IDisposable
-
-    Private ReadOnly m_Dir As String = NewTempDir()
+    Inherits TempDirTest
 
     Public Sub New()
         Directory.CreateDirectory(SSUtils.GetDataDir())
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Directory.Delete(m_Dir, True)
     End Sub
 
     <Fact>
