@@ -10,7 +10,7 @@ Public NotInheritable Class MsAccessRepairCompactAboutBox
     Private ReadOnly LabelCopyright As New Label With {.AutoSize = True}
     Private ReadOnly LabelCompanyName As New Label With {.AutoSize = True}
     Private ReadOnly TextBoxDescription As New TextBox With {.Multiline = True, .ReadOnly = True, .Width = 380, .Height = 80}
-    Private WithEvents OKButton As New Button With {.Text = "&OK", .DialogResult = DialogResult.OK}
+    Private ReadOnly OKButton As New Button With {.Text = "&OK", .DialogResult = DialogResult.OK}
 
     Public Sub New()
         Dim layout As New FlowLayoutPanel With {.Dock = DockStyle.Fill, .FlowDirection = FlowDirection.TopDown, .Padding = New Padding(10)}
@@ -34,9 +34,5 @@ Public NotInheritable Class MsAccessRepairCompactAboutBox
             LabelCompanyName.Text = .CompanyName
             TextBoxDescription.Text = .Description
         End With
-    End Sub
-
-    Private Sub OKButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles OKButton.Click
-        Close()
     End Sub
 End Class
