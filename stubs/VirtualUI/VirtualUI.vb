@@ -24,7 +24,6 @@ Namespace Cybele.Thinfinity
     End Interface
 
     Public Interface IVirtualUI
-        ReadOnly Property Active As Boolean
         ReadOnly Property ClientSettings As IClientSettings
         Function Start() As Boolean
     End Interface
@@ -52,14 +51,6 @@ Namespace Cybele.Thinfinity
     Public Class VirtualUI
         Implements IVirtualUI
 
-        Private m_Active As Boolean
-
-        Public ReadOnly Property Active As Boolean Implements IVirtualUI.Active
-            Get
-                Return m_Active
-            End Get
-        End Property
-
         Public ReadOnly Property ClientSettings As IClientSettings Implements IVirtualUI.ClientSettings
             Get
                 Return Nothing
@@ -68,7 +59,6 @@ Namespace Cybele.Thinfinity
 
         Public Function Start() As Boolean Implements IVirtualUI.Start
             Console.WriteLine("VirtualUI stand-in: started (no VirtualUI server on this machine).")
-            m_Active = True
             Return True
         End Function
     End Class
