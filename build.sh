@@ -5,4 +5,4 @@ set -e
 cd "$(dirname "$0")"
 dotnet build tests/Tests.vbproj -nologo -clp:ErrorsOnly -m:1
 export MONO_IOMAP=all LD_LIBRARY_PATH="$PWD/bin${LD_LIBRARY_PATH:+:$LD_LIBRARY_PATH}"
-exec mono "${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe" bin/Tests.dll -noshadow -noappdomain -parallel none
+exec xvfb-run -a mono "${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe" bin/Tests.dll -noshadow -noappdomain -parallel none

@@ -2,7 +2,8 @@
 ' members that SSUtilsTaskScheduler calls. RegisterTaskDefinition writes each task as a text file of
 ' Key=Value lines, <folder>/<task folder path>/<task name>.txt, where <folder> is TASKSCHEDULER_DIR
 ' or else $HOME/.local/share/TaskScheduler. The password is never written. The TaskScheduler class
-' is a COM wrapper (see ComStandIns.vb) so that Marshal.ReleaseComObject accepts it.
+' and every object that the stand-ins hand out are COM wrappers (see ComStandIns.vb) so that
+' Marshal.ReleaseComObject accepts them.
 Imports System.IO
 Imports System.Runtime.CompilerServices
 Imports System.Runtime.InteropServices
@@ -124,10 +125,10 @@ Namespace TaskScheduler
         Public Sub Connect() Implements ITaskService.Connect
         End Sub
         Public Function NewTask(flags As UInteger) As ITaskDefinition Implements ITaskService.NewTask
-            Return New TaskDefinitionImpl
+            Return ComStandIns.Wrap(New TaskDefinitionImpl)
         End Function
         Public Function GetFolder(Path As String) As ITaskFolder Implements ITaskService.GetFolder
-            Return New TaskFolderImpl With {.sPath = Path}
+            Return ComStandIns.Wrap(New TaskFolderImpl With {.sPath = Path})
         End Function
     End Class
 
@@ -136,7 +137,9 @@ Namespace TaskScheduler
         Implements ITaskFolder
         Public sPath As String
         Public Sub RegisterTaskDefinition(Path As String, pDefinition As ITaskDefinition, flags As Integer, UserId As Object, password As Object, LogonType As _TASK_LOGON_TYPE, sddl As Object) Implements ITaskFolder.RegisterTaskDefinition
-            Dim d As TaskDefinitionImpl = pDefinition
+            Dim d As TaskDefinitionImpl = ComStandIns.Unwrap(pDefinition)
+            Dim t As DailyTriggerImpl = d.Trigger
+            Dim a As ExecActionImpl = d.Action
             Dim sDir As String = Environment.GetEnvironmentVariable("TASKSCHEDULER_DIR")
             If String.IsNullOrEmpty(sDir) Then sDir = IO.Path.Combine(Environment.GetEnvironmentVariable("HOME"), ".local/share/TaskScheduler")
             sDir = IO.Path.Combine(sDir, sPath.Trim("\"c).Replace("\"c, "/"c))
@@ -148,44 +151,46 @@ Namespace TaskScheduler
                 "PrincipalLogonType=" & d.LogonType.ToString,
                 "Hidden=" & d.Hidden,
                 "MultipleInstances=" & d.MultipleInstances.ToString,
-                "TriggerType=" & d.TriggerType.ToString,
-                "StartBoundary=" & d.StartBoundary,
-                "DaysInterval=" & d.DaysInterval,
-                "ActionPath=" & d.Path,
-                "Arguments=" & d.Arguments,
-                "WorkingDirectory=" & d.WorkingDirectory,
+                "TriggerType=" & t.TriggerType.ToString,
+                "StartBoundary=" & t.StartBoundary,
+                "DaysInterval=" & t.DaysInterval,
+                "ActionPath=" & a.Path,
+                "Arguments=" & a.Arguments,
+                "WorkingDirectory=" & a.WorkingDirectory,
                 "User=" & CStr(UserId)})
         End Sub
     End Class
 
-    ''' <summary>The task definition and its parts (one trigger, one action) in one object.</summary>
+    ''' <summary>The task definition with its settings, registration info, principal and collections
+    ''' in one object; each collection holds one item.</summary>
     <ComVisible(True), ClassInterface(ClassInterfaceType.None)>
     Friend Class TaskDefinitionImpl
-        Implements ITaskDefinition, IRegistrationInfo, ITaskSettings, IPrincipal, ITriggerCollection, IDailyTrigger, IActionCollection, IExecAction
-        Public TriggerType As _TASK_TRIGGER_TYPE2
+        Implements ITaskDefinition, IRegistrationInfo, ITaskSettings, IPrincipal, ITriggerCollection, IActionCollection
+        Public Trigger As DailyTriggerImpl
+        Public Action As ExecActionImpl
         Public ReadOnly Property RegistrationInfo As IRegistrationInfo Implements ITaskDefinition.RegistrationInfo
             Get
-                Return Me
+                Return ComStandIns.Wrap(Me)
             End Get
         End Property
         Public ReadOnly Property Triggers As ITriggerCollection Implements ITaskDefinition.Triggers
             Get
-                Return Me
+                Return ComStandIns.Wrap(Me)
             End Get
         End Property
         Public ReadOnly Property Settings As ITaskSettings Implements ITaskDefinition.Settings
             Get
-                Return Me
+                Return ComStandIns.Wrap(Me)
             End Get
         End Property
         Public ReadOnly Property Principal As IPrincipal Implements ITaskDefinition.Principal
             Get
-                Return Me
+                Return ComStandIns.Wrap(Me)
             End Get
         End Property
         Public ReadOnly Property Actions As IActionCollection Implements ITaskDefinition.Actions
             Get
-                Return Me
+                Return ComStandIns.Wrap(Me)
             End Get
         End Property
         Public Property Description As String Implements IRegistrationInfo.Description
@@ -193,14 +198,26 @@ Namespace TaskScheduler
         Public Property Hidden As Boolean Implements ITaskSettings.Hidden
         Public Property LogonType As _TASK_LOGON_TYPE Implements IPrincipal.LogonType
         Public Function CreateTrigger(Type As _TASK_TRIGGER_TYPE2) As ITrigger Implements ITriggerCollection.Create
-            TriggerType = Type
-            Return Me
+            Trigger = New DailyTriggerImpl With {.TriggerType = Type}
+            Return ComStandIns.Wrap(Trigger)
         End Function
+        Public Function CreateAction(Type As _TASK_ACTION_TYPE) As IAction Implements IActionCollection.Create
+            Action = New ExecActionImpl
+            Return ComStandIns.Wrap(Action)
+        End Function
+    End Class
+
+    <ComVisible(True), ClassInterface(ClassInterfaceType.None)>
+    Friend Class DailyTriggerImpl
+        Implements IDailyTrigger
+        Public TriggerType As _TASK_TRIGGER_TYPE2
         Public Property StartBoundary As String Implements ITrigger.StartBoundary
         Public Property DaysInterval As Short Implements IDailyTrigger.DaysInterval
-        Public Function CreateAction(Type As _TASK_ACTION_TYPE) As IAction Implements IActionCollection.Create
-            Return Me
-        End Function
+    End Class
+
+    <ComVisible(True), ClassInterface(ClassInterfaceType.None)>
+    Friend Class ExecActionImpl
+        Implements IExecAction
         Public Property Path As String Implements IExecAction.Path
         Public Property Arguments As String Implements IExecAction.Arguments
         Public Property WorkingDirectory As String Implements IExecAction.WorkingDirectory

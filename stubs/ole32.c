@@ -1,8 +1,12 @@
 /* Stand-in for ole32.dll's CoCreateInstance: these machines have no COM class registry. Mono calls
  * it for `New` on a ComImport class; it asks the managed ComStandIns.Create(clsid) in Stubs.dll
  * (already loaded, since the ComImport classes live there) for the IUnknown of a stand-in.
- * The mono executable exports the embedding functions declared here. */
-#include <stddef.h>
+ * The mono executable exports the embedding functions declared here.
+ * Also the tear-offs that ComStandIns.Wrap uses: Mono turns a pointer to one of its own COM-callable
+ * wrappers (CCW) back into the managed object; a tear-off is the same interface at another address,
+ * so Mono makes a real COM wrapper of it, which Marshal.ReleaseComObject accepts. */
+#include <stdlib.h>
+#include <string.h>
 
 typedef struct _MonoDomain MonoDomain;
 typedef struct _MonoAssembly MonoAssembly;
@@ -50,4 +54,67 @@ int CoCreateInstance(const void *rclsid, void *outer, unsigned int context, cons
         return E_FAIL;
     *ppv = *(void **)mono_object_unbox(ret);
     return *ppv ? 0 : REGDB_E_CLASSNOTREG;
+}
+
+/* The first two words are the CCW's own (Mono's CCW methods read the second to find their object);
+ * the vtable is a copy of the CCW's whose QueryInterface answers with tear-offs. */
+struct tearoff {
+    void **vtbl;
+    void *ccw_word;
+    void **orig;
+    struct tearoff *next;
+    int slots;
+};
+
+static struct tearoff *tearoffs;
+
+static struct tearoff *find_tearoff(void *orig)
+{
+    struct tearoff *t;
+    for (t = tearoffs; t; t = t->next)
+        if (t->orig == orig)
+            return t;
+    return NULL;
+}
+
+static int tearoff_query_interface(struct tearoff *self, const void *riid, void **ppv)
+{
+    int (*query)(void *, const void *, void **) = (int (*)(void *, const void *, void **))(*(void ***)self->orig)[0];
+    int hr = query(self->orig, riid, ppv);
+    struct tearoff *t;
+    if (hr == 0 && *ppv && (t = find_tearoff(*ppv)))
+        *ppv = t;
+    return hr;
+}
+
+/* The tear-off of the CCW interface pointer ccw, whose vtable has slots entries; the same pointer
+ * always gives the same tear-off, refreshed when Mono has reused the address for a new CCW. */
+void *ComTearOff(void **ccw, int slots)
+{
+    struct tearoff *t = find_tearoff(ccw);
+    if (!t) {
+        t = calloc(1, sizeof *t);
+        t->orig = ccw;
+        t->next = tearoffs;
+        tearoffs = t;
+    }
+    if (t->slots != slots || t->ccw_word != ccw[1] || memcmp(t->vtbl + 1, *(void ***)ccw + 1, (slots - 1) * sizeof(void *))) {
+        void **vtbl = malloc(slots * sizeof(void *));
+        memcpy(vtbl, *(void ***)ccw, slots * sizeof(void *));
+        vtbl[0] = (void *)tearoff_query_interface;
+        t->vtbl = vtbl;
+        t->ccw_word = ccw[1];
+        t->slots = slots;
+    }
+    return t;
+}
+
+/* The CCW interface pointer behind the tear-off p, or p itself when it is none. */
+void *ComTearOffOriginal(void *p)
+{
+    struct tearoff *t;
+    for (t = tearoffs; t; t = t->next)
+        if ((void *)t == p)
+            return t->orig;
+    return p;
 }

@@ -50,9 +50,7 @@ Public Class WindowTests
     <Fact>
     Public Sub TaskSchedulerRegistersTheDailyTask()
         Environment.SetEnvironmentVariable("TASKSCHEDULER_DIR", m_Dir)
-        ' Known limit under Mono: the Finally's ReleaseComObject on the folder the service handed
-        ' out throws after the task is registered.
-        Record.Exception(Sub() SSUtilsTaskScheduler.TaskSchedulerCreate("me", "secret pw", "host", "MSARC daily.ini", "MSARC Console backup", New Date(2026, 1, 2, 3, 4, 0),
+        Assert.Equal(0L, SSUtilsTaskScheduler.TaskSchedulerCreate("me", "secret pw", "host", "MSARC daily.ini", "MSARC Console backup", New Date(2026, 1, 2, 3, 4, 0),
             "/opt/MsAccessRepairCompactConsole.exe", "/opt/", "/ini=""daily.ini""", 1, "\", True,
             TaskScheduler._TASK_ACTION_TYPE.TASK_ACTION_EXEC, TaskScheduler._TASK_LOGON_TYPE.TASK_LOGON_PASSWORD,
             TaskScheduler._TASK_TRIGGER_TYPE2.TASK_TRIGGER_DAILY, TaskScheduler._TASK_INSTANCES_POLICY.TASK_INSTANCES_IGNORE_NEW,

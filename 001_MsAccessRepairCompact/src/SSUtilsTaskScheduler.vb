@@ -112,9 +112,8 @@ Public Module SSUtilsTaskScheduler
                  "Task Desc:" + vbTab + sTaskDescription, _
                  bShowMsg, bLogFileWrite, bOutputConsole)
             lngErr = Err.Number
-        Finally
             SSUtils.LogFileWrite("An error occurred creating a Task Scheduler task.", True, True, True, True, "", True, False)
-
+        Finally
             If rfParent IsNot Nothing Then
                 ' ReleaseComObject is repeated until the count reaches zero, so the wrapper drops
                 ' every reference it holds. Child objects are released before the service.
