@@ -63,7 +63,7 @@ struct tearoff {
     void *ccw_word;
     void **orig;
     struct tearoff *next;
-    int slots;
+    void **source; /* the CCW's vtable, copied into vtbl */
 };
 
 static struct tearoff *tearoffs;
@@ -98,13 +98,13 @@ void *ComTearOff(void **ccw, int slots)
         t->next = tearoffs;
         tearoffs = t;
     }
-    if (t->slots != slots || t->ccw_word != ccw[1] || memcmp(t->vtbl + 1, *(void ***)ccw + 1, (slots - 1) * sizeof(void *))) {
+    if (t->source != *(void ***)ccw || t->ccw_word != ccw[1]) {
         void **vtbl = malloc(slots * sizeof(void *));
         memcpy(vtbl, *(void ***)ccw, slots * sizeof(void *));
         vtbl[0] = (void *)tearoff_query_interface;
         t->vtbl = vtbl;
         t->ccw_word = ccw[1];
-        t->slots = slots;
+        t->source = *(void ***)ccw;
     }
     return t;
 }
