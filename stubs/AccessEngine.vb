@@ -147,8 +147,7 @@ Namespace Microsoft.Office.Interop.Access.Dao
     <ComImport, Guid("00000021-0000-0010-8000-00AA006D2EA4")>
     Public Interface _DBEngine
         Sub CompactDatabase(SrcName As String, DstName As String, DstLocale As Object, Options As Object, SrcLocale As Object)
-        Sub OpenDatabase(Name As String)
-        ReadOnly Property Properties As Properties
+        Function OpenDatabase(Name As String) As Database
     End Interface
 
     <ComImport, Guid("00000021-0000-0010-8000-00AA006D2EA4"), CoClass(GetType(DBEngineClass))>
@@ -156,14 +155,10 @@ Namespace Microsoft.Office.Interop.Access.Dao
         Inherits _DBEngine
     End Interface
 
-    <ComImport, Guid("00000029-0000-0010-8000-00AA006D2EA4")>
-    Public Interface Properties
-        Default ReadOnly Property Item(Index As Object) As [Property]
-    End Interface
-
-    <ComImport, Guid("00000027-0000-0010-8000-00AA006D2EA4")>
-    Public Interface [Property]
-        ReadOnly Property Value As Object
+    <ComImport, Guid("00000071-0000-0010-8000-00AA006D2EA4")>
+    Public Interface Database
+        ReadOnly Property Version As String
+        Sub Close()
     End Interface
 
     <ComImport, Guid("CD7791B9-43FD-42C5-AE42-8DD2811F0419"), ClassInterface(ClassInterfaceType.None)>
@@ -173,42 +168,28 @@ Namespace Microsoft.Office.Interop.Access.Dao
         Public Overridable Sub CompactDatabase(SrcName As String, DstName As String, DstLocale As Object, Options As Object, SrcLocale As Object) Implements _DBEngine.CompactDatabase
         End Sub
         <MethodImpl(MethodImplOptions.InternalCall, MethodCodeType:=MethodCodeType.Runtime)>
-        Public Overridable Sub OpenDatabase(Name As String) Implements _DBEngine.OpenDatabase
-        End Sub
-        Public Overridable ReadOnly Property Properties As Properties Implements _DBEngine.Properties
-            <MethodImpl(MethodImplOptions.InternalCall, MethodCodeType:=MethodCodeType.Runtime)>
-            Get
-            End Get
-        End Property
+        Public Overridable Function OpenDatabase(Name As String) As Database Implements _DBEngine.OpenDatabase
+        End Function
     End Class
 
-    ''' <summary>CompactDatabase takes plain paths; Properties("Version") is the version of the
-    ''' database last opened: "3.0" Jet 3, "4.0" Jet 4, "12.0" ACE.</summary>
+    ''' <summary>CompactDatabase takes plain paths; OpenDatabase gives the database, whose Version
+    ''' comes from its header: "3.0" Jet 3, "4.0" Jet 4, "12.0" ACE.</summary>
     <ComVisible(True), ClassInterface(ClassInterfaceType.None)>
     Friend Class DBEngineImpl
-        Implements DBEngine, Properties, [Property]
-        Private sVersion As String
+        Implements DBEngine
         Public Sub CompactDatabase(SrcName As String, DstName As String, DstLocale As Object, Options As Object, SrcLocale As Object) Implements _DBEngine.CompactDatabase
             AccessFile.Compact(SrcName, DstName)
         End Sub
-        Public Sub OpenDatabase(Name As String) Implements _DBEngine.OpenDatabase
-            sVersion = {"3.0", "4.0", "12.0"}(Math.Min(AccessFile.ReadVersion(Name), 2))
+        Public Function OpenDatabase(Name As String) As Database Implements _DBEngine.OpenDatabase
+            Return New DatabaseImpl With {.Version = {"3.0", "4.0", "12.0"}(Math.Min(AccessFile.ReadVersion(Name), 2))}
+        End Function
+    End Class
+
+    <ComVisible(True), ClassInterface(ClassInterfaceType.None)>
+    Friend Class DatabaseImpl
+        Implements Database
+        Public Property Version As String Implements Database.Version
+        Public Sub Close() Implements Database.Close
         End Sub
-        Public ReadOnly Property Properties As Properties Implements _DBEngine.Properties
-            Get
-                Return Me
-            End Get
-        End Property
-        Public ReadOnly Property Item(Index As Object) As [Property] Implements Properties.Item
-            Get
-                If CStr(Index) <> "Version" Then Throw New COMException("Item not found in this collection.", &H800A0CC1)
-                Return Me
-            End Get
-        End Property
-        Public ReadOnly Property Value As Object Implements [Property].Value
-            Get
-                Return sVersion
-            End Get
-        End Property
     End Class
 End Namespace

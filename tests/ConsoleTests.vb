@@ -65,7 +65,7 @@ Public Class ConsoleTests
 
     <Fact>
     Public Sub CheckSourceFileRefusesBlankAndMissingAndFindsTheAlternatePrefix()
-        Assert.NotEqual(0L, MsAccessRepairCompactDB.CheckSourceFile("", "", False))
+        Assert.Equal(-1L, MsAccessRepairCompactDB.CheckSourceFile("", "", False))
         Assert.Equal(-1L, MsAccessRepairCompactDB.CheckSourceFile(Path.Combine(m_Dir, "Gone.mdb"), "", False))
 
         AccessFiles.Make(Path.Combine(m_Dir, "Sales_2024.mdb"))
@@ -123,6 +123,22 @@ Public Class ConsoleTests
         Assert.Equal("not an Access database", File.ReadAllText(sSrc))
         Assert.Contains("Restored backup file due to error: " & sFilename1, File.ReadAllText(SSUtils.GetAppLogFilename(True)))
         Assert.False(File.Exists(Path.ChangeExtension(sFilename1, "zip")))
+    End Sub
+
+    <Fact>
+    Public Sub ZipOverwriteKeepsTheArchiveWhenTheInputIsMissingAndSkipsItInItsFolder()
+        Dim sZip = Path.Combine(m_Dst, "Sales.zip")
+        Assert.Equal(enumSSUtils.SUCCESS, SSUtilsZip.ZipFile(sZip, AccessFiles.Make(Path.Combine(m_Dir, "Sales.mdb")), True, 9, False, False))
+        Assert.Equal(enumSSUtils.EX_GENERAL, SSUtilsZip.ZipFile(sZip, Path.Combine(m_Dir, "Gone.mdb"), True, 9, False, False))
+        Using zip As New ZipFile(sZip)
+            Assert.NotNull(zip.GetEntry("Sales.mdb"))
+        End Using
+
+        File.WriteAllText(Path.Combine(m_Dst, "notes.txt"), "notes")
+        Assert.Equal(enumSSUtils.SUCCESS, SSUtilsZip.ZipFolder(sZip, m_Dst, True, 9, False))
+        Using zip As New ZipFile(sZip)
+            Assert.Equal(1L, zip.Count)
+        End Using
     End Sub
 
     <Fact>

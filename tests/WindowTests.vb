@@ -19,6 +19,24 @@ Public Class WindowTests
     End Sub
 
     <Fact>
+    Public Sub AccessDbVersionIsTheOpenedDatabasesVersion()
+        Dim sVersion = ""
+        Assert.Equal(12, SSUtilsADO.GetAccessDbVersion(AccessFiles.Make(Path.Combine(m_Dir, "New.accdb"), "Standard ACE DB", 2), sVersion, False))
+        Assert.Equal("Microsoft Access 2007-2010", sVersion)
+        Assert.Equal(3, SSUtilsADO.GetAccessDbVersion(AccessFiles.Make(Path.Combine(m_Dir, "Old.mdb"), "Standard Jet DB", 0), sVersion, False))
+    End Sub
+
+    <Fact>
+    Public Sub ReplaceStringInBinaryArrayKeepsEveryByteThatIsNoMatch()
+        Dim ReplaceIn = Function(sSrc As String, sFind As String, sRep As String) Text.Encoding.UTF8.GetString(
+            SSUtils.ReplaceStringInBinaryArray(Text.Encoding.UTF8.GetBytes(sSrc), sFind, sRep, enumCompareType.ctUTF8))
+        Assert.Equal("xaxb<y>", ReplaceIn("xaxbab", "ab", "<y>"))
+        Assert.Equal("0123456789", ReplaceIn("0123456789", "ab", "c"))
+        Assert.Equal("xy", ReplaceIn("xaby", "ab", ""))
+        Assert.Equal("xya", ReplaceIn("xya", "ab", "c"))
+    End Sub
+
+    <Fact>
     Public Sub VerifyPasswordAcceptsAMatchingPair()
         Assert.True(frmMsAccessRepairCompact.VerifyPassword("pass word", "pass word", "no match"))
     End Sub

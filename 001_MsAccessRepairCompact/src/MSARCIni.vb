@@ -25,7 +25,8 @@ Public Class MSARCIni
     ''' <summary>
     ''' Each credential field has its own passphrase and vector, built once per instance from the
     ''' machine key values. Text written with one pair reads back only with the same pair and the
-    ''' same machine values. Reordering these concatenations makes every stored credential
+    ''' same machine values, and only for the user who wrote it (SSUtilsCrypto protects it with that
+    ''' user's key as well). Reordering these concatenations makes every stored credential
     ''' unreadable.
     ''' </summary>
     Private INI_PP_UNWG As String = SSUtilsSysMgmt.GetUniqueMachineKey(enumUniqueMachineKey.UMK_DIG_PROD_ID) & SSUtilsSysMgmt.GetUniqueMachineKey(enumUniqueMachineKey.UMK_PROD_ID)
@@ -222,6 +223,7 @@ Module Test_MSARCIni
         Dim m_sDBUserPasswordVerify As String = "I am a WG password.. "
         Dim m_sDBUsernameVerify As String = m_sDBUsername
         Dim m_sDBUserPasswordVerify1 As String = m_sDBUserPassword
+        Dim m_sDBPasswordVerify1 As String = m_sDBPassword
 
         Dim m_sSrcFilename As String = ""
         Dim m_sAtlFilenamePrefix As String = ""
@@ -244,7 +246,7 @@ Module Test_MSARCIni
                            m_sDBPassword, m_sDBPasswordVerify, m_bUseWkgrpSecurity, _
                            m_sDBUsername, m_sDBUserPassword, m_sDBUserPasswordVerify, m_sWkgPass, m_bCheckDAO)
 
-        If m_sDBPassword <> m_sDBPassword Then
+        If m_sDBPassword <> m_sDBPasswordVerify1 Then
             MsgBox("sDBPassword do not match!")
         End If
         If m_sDBUsername <> m_sDBUsernameVerify Then

@@ -160,7 +160,7 @@ Public Class SSUtils
         ' A bare newline entry gets no stamp, so blank separator lines stay blank.
         If sEntry <> vbNewLine Then
             If bAddStampDate Then sEntry2 = sEntry2 & Format(Now(), "yyyyMMdd") & " "
-            If bAddStampTime Then sEntry2 = sEntry2 & Format(Now(), "hh:mm:ss:ffff") & " "
+            If bAddStampTime Then sEntry2 = sEntry2 & Format(Now(), "HH:mm:ss:ffff") & " "
         End If
 
         ' The console gets the text before newline flattening, so it keeps its line breaks.
@@ -307,7 +307,7 @@ Public Class SSUtils
         sRet = sName & DblVbNewLine
 
         iMax = aString.GetUpperBound(0) + 1
-        If iMax < 0 Then
+        If iMax < 1 Then
             sRet &= "No strings selected!"
         Else
             iMax -= 1
@@ -417,9 +417,9 @@ Public Class SSUtils
             End If
 
             ' StreamWriter writes UTF-8 without a byte order mark by default.
-            Dim sw As System.IO.StreamWriter = New System.IO.StreamWriter(sFilename)
-            sw.Write(sStr)
-            sw.Close()
+            Using sw As System.IO.StreamWriter = New System.IO.StreamWriter(sFilename)
+                sw.Write(sStr)
+            End Using
         Catch ex As Exception
             ShowErrorEx(ex, "Error occurred writing to text file: " & DblVbNewLine & Box(sFilename), bShowMsg, bLogFileWrite, bOutputConsole)
             ret = enumSSUtils.EX_FILE_WRITE
@@ -436,7 +436,7 @@ Public Class SSUtils
             sStr = IO.File.ReadAllText(sFilename)
         Catch ex As Exception
             ShowErrorEx(ex, "Error occurred reading from text file: " & DblVbNewLine & Box(sFilename), bShowMsg, bLogFileWrite, bOutputConsole)
-            retVal = enumSSUtils.EX_FILE_WRITE
+            retVal = enumSSUtils.EX_FILE_READ
         End Try
 
         FileTextRead = retVal
@@ -457,9 +457,9 @@ Public Class SSUtils
 
             ' FileMode.Create would truncate on its own; the check above is what makes bOverwrite
             ' matter.
-            Dim fs As New IO.FileStream(sFilename, IO.FileMode.Create, IO.FileAccess.Write)
-            fs.Write(cBin, 0, cBin.Length)
-            fs.Close()
+            Using fs As New IO.FileStream(sFilename, IO.FileMode.Create, IO.FileAccess.Write)
+                fs.Write(cBin, 0, cBin.Length)
+            End Using
         Catch ex As Exception
             ShowErrorEx(ex, "Error occurred writing to binary file: " & DblVbNewLine & Box(sFilename), bShowMsg, bLogFileWrite, bOutputConsole)
             ret = enumSSUtils.EX_FILE_WRITE
@@ -482,7 +482,7 @@ Public Class SSUtils
             cBin = IO.File.ReadAllBytes(sFilename)
         Catch ex As Exception
             ShowErrorEx(ex, "Error occurred reading from binary file: " & DblVbNewLine & Box(sFilename), bShowMsg, bLogFileWrite, bOutputConsole)
-            retVal = enumSSUtils.EX_FILE_WRITE
+            retVal = enumSSUtils.EX_FILE_READ
         End Try
 
         FileBinaryRead = retVal
@@ -528,9 +528,10 @@ Public Class SSUtils
             iFndPosN2 = 0
 
             'Resize destination array
-            ReDim ret(CInt((aSrc.Length / bFind.Length + 1) * CInt(IIf(bReplace.Length <= 1, 1, bReplace.Length))))
-            ' ret is sized for every chunk matching. A 10-byte source, 2-byte find and 3-byte
-            ' replacement give (10 / 2 + 1) * 3 = 18, so 19 bytes. Finally trims this to the bytes
+            ReDim ret(CInt(Math.Max(aSrc.Length, (aSrc.Length / bFind.Length + 1) * CInt(IIf(bReplace.Length <= 1, 1, bReplace.Length)))))
+            ' ret is sized for every chunk matching, or for none. A 10-byte source, 2-byte find and
+            ' 3-byte replacement give (10 / 2 + 1) * 3 = 18, so 19 bytes; with a 1-byte
+            ' replacement it is the source's 10, so 11 bytes. Finally trims this to the bytes
             ' actually written.
             Dim iRetLen As Integer = ret.Length
 
@@ -550,7 +551,7 @@ Public Class SSUtils
                     iFndPosN = iSrcPos + iFndPos                     'start position of possible match
                     ' Rechecks the whole find sequence from the candidate start.
                     For iFndPosN2 = 0 To iFndMax                    'validate match
-                        If aSrc(iFndPosN + iFndPosN2) <> bFind(iFndPosN2) Then                    'no match
+                        If iFndPosN + iFndPosN2 > iSrcMax OrElse aSrc(iFndPosN + iFndPosN2) <> bFind(iFndPosN2) Then                    'no match (or past the end)
                             Exit For
                         End If
                     Next iFndPosN2
@@ -560,6 +561,7 @@ Public Class SSUtils
                         'have a match to Find in source
                         If iRepMax < 1 Then
                             'replacement is an blank string or vbNullString
+                            iSrcPos = iSrcPos + iFndMax
                             Exit For
                         End If
                         'copy replacement array to destination
@@ -569,14 +571,22 @@ Public Class SSUtils
                         ' a 3-byte match at 5 resumes at 8.
                         iSrcPos = iSrcPos + iFndMax
                         Exit For
+                    Else
+                        ' Only a start of the find sequence: the source byte is copied through.
+                        ret(idst) = aSrc(iSrcPos)
+                        idst += 1
+                        Exit For
                     End If
                 Next iFndPos
             Next iSrcPos
         Catch ex As Exception
+            ' A failure hands back the source unchanged, not a part of the result.
+            ret = Nothing
         Finally
             'resize destination array
             If ret Is Nothing Then
-                ' Nothing was allocated, so the caller gets the source array itself, not a copy.
+                ' Nothing was allocated, or the replacement failed, so the caller gets the source
+                ' array itself, not a copy.
                 ret = aSrc
             Else
                 ' Trims to the bytes written; with none written the result is a zero-length array.
@@ -1062,7 +1072,7 @@ Public Class SSUtils
 
     Public Shared Function GetDomainNameFromEmailAddr(ByVal sEmailAddr As String) As String
         Try
-            GetDomainNameFromEmailAddr = Mid(sEmailAddr, sEmailAddr.IndexOf("@", StringComparison.Ordinal) + 2)
+            GetDomainNameFromEmailAddr = If(sEmailAddr.Contains("@"), Mid(sEmailAddr, sEmailAddr.IndexOf("@", StringComparison.Ordinal) + 2), "")
         Catch ex As Exception
             GetDomainNameFromEmailAddr = ""
         End Try

@@ -225,8 +225,11 @@ Public Module SSUtilsADO
                 sConn = GetConnectStrACE(bUseDBPassword, sDBPassword)
                 ' DOCS, Oct 23, 2013
                 ' AccessDB 2013 is still returning version 14, not 15
-                oDBEngine.CompactDatabase(sSrcFilename, sDestFilename, Nothing, Nothing, sConn)
-                Runtime.InteropServices.Marshal.ReleaseComObject(oDBEngine)
+                Try
+                    oDBEngine.CompactDatabase(sSrcFilename, sDestFilename, Nothing, Nothing, sConn)
+                Finally
+                    Runtime.InteropServices.Marshal.ReleaseComObject(oDBEngine)
+                End Try
 
             Else
 
@@ -248,8 +251,11 @@ Public Module SSUtilsADO
                 ' Type=5;", so the destination keeps the source's format.
                 Dim sDestConn As String = GetConnectStrJET(sProvider, sDestFilename, bUseDBPassword, sDBPassword, bUseWkgrpSecurity, sWkgrpInfoFile, sDBUsername, sDBUserPassword, True, nDBType)
                 Dim oJE As New JRO.JetEngine
-                Call oJE.CompactDatabase(sSrcConn, sDestConn)
-                Runtime.InteropServices.Marshal.ReleaseComObject(oJE)
+                Try
+                    Call oJE.CompactDatabase(sSrcConn, sDestConn)
+                Finally
+                    Runtime.InteropServices.Marshal.ReleaseComObject(oJE)
+                End Try
 
             End If
 
@@ -313,11 +319,13 @@ Exit_This:
 
             Dim oDBEngine As Microsoft.Office.Interop.Access.Dao._DBEngine
             oDBEngine = New Microsoft.Office.Interop.Access.Dao.DBEngine
-            oDBEngine.OpenDatabase(sSrcFilename)
+            Dim oDB As Microsoft.Office.Interop.Access.Dao.Database = oDBEngine.OpenDatabase(sSrcFilename)
 
-            ' The Version value is converted to Integer, e.g. "12.0" becomes 12; on success that
-            ' number is the return value.
-            lErr = oDBEngine.Properties("Version").Value.ToString
+            ' The database's Version value is converted to Integer, e.g. "12.0" becomes 12; on
+            ' success that number is the return value.
+            lErr = oDB.Version
+            oDB.Close()
+            Runtime.InteropServices.Marshal.ReleaseComObject(oDBEngine)
             ' Any number not listed falls to "Unknown", but the number is still returned.
             Select Case lErr
                 Case 2

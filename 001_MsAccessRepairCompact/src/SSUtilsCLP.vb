@@ -32,6 +32,7 @@ Public Class SSUtilsCLP
     ''' </summary>
     ''' <returns>`Boolean` True success otherwise false</returns>
     Public Function ParseCommandLinePairs() As Boolean
+        Dim bPairsRead As Boolean = True
 
         Try
 
@@ -58,15 +59,16 @@ Public Class SSUtilsCLP
                 Next
             End If
 
-            ' Finally still runs after Exit Function, so m_CmdLineList is always rebuilt and its
-            ' result assigned as the return value.
+            ' Finally still runs after Exit Function, so m_CmdLineList is always rebuilt. Its
+            ' result is the return value, and False when the pairs could not be read.
             Exit Function
 
         Catch ex As Exception
             ' Ignore the error and return false as it's not that important.
             m_CmdLinePairs.Clear()
+            bPairsRead = False
         Finally
-            ParseCommandLinePairs = ParseCommandLineList()
+            ParseCommandLinePairs = ParseCommandLineList() AndAlso bPairsRead
         End Try
 
     End Function

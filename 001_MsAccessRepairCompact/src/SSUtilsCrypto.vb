@@ -4,7 +4,9 @@ Imports System.Text
 ''' <summary>
 ''' Symmetric encryption of short texts for an INI line: AES-256 (CBC) with the key derived from the
 ''' passphrase and the IV from the vector, and an HMAC so that text written with another passphrase
-''' or vector fails to decrypt. The result is Base64.
+''' or vector fails to decrypt. The whole is then protected with the data protection key of the user
+''' who encrypts (DataProtectionScope.CurrentUser), so the passphrase and vector alone don't decrypt
+''' it, and neither does another user. The result is Base64.
 ''' </summary>
 Public Class SSUtilsCrypto
     Private ReadOnly m_Key() As Byte
@@ -25,16 +27,17 @@ Public Class SSUtilsCrypto
             Dim aPlain = Encoding.UTF8.GetBytes(sText)
             aCipher = enc.TransformFinalBlock(aPlain, 0, aPlain.Length)
         End Using
-        Return Convert.ToBase64String(aCipher.Concat(Mac(aCipher)).ToArray())
+        Return Convert.ToBase64String(ProtectedData.Protect(aCipher.Concat(Mac(aCipher)).ToArray(), m_IV, DataProtectionScope.CurrentUser))
     End Function
 
     ''' <summary>
-    ''' Throws CryptographicException when the text was not written with this passphrase and vector.
+    ''' Throws CryptographicException when the text was not written with this passphrase and vector,
+    ''' or by another user.
     ''' </summary>
     Public Function Decrypt(ByVal sText As String) As String
         Dim aAll() As Byte
         Try
-            aAll = Convert.FromBase64String(sText)
+            aAll = ProtectedData.Unprotect(Convert.FromBase64String(sText), m_IV, DataProtectionScope.CurrentUser)
         Catch ex As FormatException
             Throw New CryptographicException("The text is not encrypted.", ex)
         End Try

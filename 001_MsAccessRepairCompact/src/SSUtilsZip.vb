@@ -17,7 +17,7 @@ Public Module SSUtilsZip
         ' Exit codes are in enumSSUtils
 
         Dim sFiles() As String
-        Dim fs As System.IO.FileStream
+        Dim fs As System.IO.FileStream = Nothing
         Dim btt() As Byte
         Dim ze As ZipEntry
         Dim zos As ZipOutputStream = Nothing
@@ -43,7 +43,7 @@ Public Module SSUtilsZip
 
             ' Only files directly in the folder are listed, not subfolders. The list is taken
             ' before the archive is created, so a new archive inside the source folder is not
-            ' packed into itself.
+            ' packed into itself; an existing one that is overwritten is skipped below.
             sFiles = System.IO.Directory.GetFiles(sSourceDir)
 
             If System.IO.File.Exists(sZipFilename) And Not bForceOverwrite Then
@@ -57,6 +57,7 @@ Public Module SSUtilsZip
             zos.SetLevel(nCompressionLevel)
 
             For Each strFile As String In sFiles
+                If System.IO.Path.GetFullPath(strFile) = System.IO.Path.GetFullPath(sZipFilename) Then Continue For
                 fs = System.IO.File.OpenRead(strFile)
                 ' The whole file is held in memory. An empty file gives an upper bound of -1,
                 ' which is an empty array. A file over 2 GB overflows Integer and returns
@@ -81,6 +82,7 @@ Public Module SSUtilsZip
 
         Catch ex As Exception
             ShowErrorEx(ex, "Error in SSUtilsZip.ZipFolder()", bShowMsgBox, bLogFileWrite, False)
+            If Not IsNothing(fs) Then fs.Close()
             If Not IsNothing(zos) Then
                 zos.Finish()
                 zos.Close()
@@ -100,7 +102,7 @@ Public Module SSUtilsZip
 
         ' With bAddFolderInfo False, the entry keeps only the file name, so C:\Data\db.mdb is
         ' stored as db.mdb.
-        Dim fs As System.IO.FileStream
+        Dim fs As System.IO.FileStream = Nothing
         Dim btt() As Byte
         Dim ze As ZipEntry
         Dim zos As ZipOutputStream = Nothing
@@ -127,6 +129,11 @@ Public Module SSUtilsZip
                 Return enumSSUtils.EX_FILE_EXISTS
             End If
 
+            ' Open the file for input, before the output file is created, so that an existing
+            ' archive is kept when the input can't be read
+
+            fs = System.IO.File.OpenRead(sFilename)
+
             ' Create the output file
 
             zos = New ZipOutputStream(System.IO.File.Create(sZipFilename))
@@ -134,10 +141,6 @@ Public Module SSUtilsZip
             ' Set compression level
 
             zos.SetLevel(nCompressionLevel)
-
-            ' Open the file for input
-
-            fs = System.IO.File.OpenRead(sFilename)
 
             ' Load in the file
 
@@ -163,6 +166,7 @@ Public Module SSUtilsZip
 
         Catch ex As Exception
             ShowErrorEx(ex, "Error in SSUtilsZip.ZipFile()", bShowMsgBox, bLogFileWrite, False)
+            If Not IsNothing(fs) Then fs.Close()
             If Not IsNothing(zos) Then
                 zos.Finish()
                 zos.Close()

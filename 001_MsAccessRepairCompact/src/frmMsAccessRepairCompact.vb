@@ -543,7 +543,11 @@ Public Class frmMsAccessRepairCompact
     End Sub
 
     Private Sub mnFileExit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnFileExit.Click
-        If Not CancelCloseForm() Then Me.Close()
+        ' Dirty is cleared once answered, so FormClosing doesn't ask again.
+        If Not CancelCloseForm() Then
+            Dirty = False
+            Me.Close()
+        End If
     End Sub
 
     Private Sub btnExit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnExit.Click
@@ -691,8 +695,8 @@ Public Class frmMsAccessRepairCompact
                     sPassword = xType.Password
                     sUserID = xType.UserID
                     dtStartTime = xType.StartTime
-                    sStartTime = dtStartTime.ToString("yyyy-MM-0dTH:mm:00")        ' 2015-10-01T00:00:00
-                    sDateCreated = Date.Now.ToString("yyyy-MM-0dTH:mm:ss.0000000")    ' 2015-09-01T08:45:04.851488 
+                    sStartTime = dtStartTime.ToString("yyyy-MM-ddTHH:mm:00")        ' 2015-10-01T00:00:00
+                    sDateCreated = Date.Now.ToString("yyyy-MM-ddTHH:mm:ss.0000000")    ' 2015-09-01T08:45:04.851488 
                     sMsacCL = GetAppDir() & Path.DirectorySeparatorChar & "MsAccessRepairCompactConsole.exe"
                     sMachineName = xType.MachineName
                     sTaskName = xType.TaskName

@@ -21,8 +21,9 @@ Public Class MSARCIni
 
     ''' <summary>
     ''' The six keys and IVs below are built only from this machine's key values. A value encrypted
-    ''' here decrypts only where those values match. Changing the order, position or length of any
-    ''' piece makes every stored DB password, username and user password unreadable.
+    ''' here decrypts only where those values match, and only for the user who encrypted it
+    ''' (SSUtilsCrypto protects it with that user's key as well). Changing the order, position or
+    ''' length of any piece makes every stored DB password, username and user password unreadable.
     ''' </summary>
     Private INI_PP_UNWG As String = GetUniqueMachineKey(enumUniqueMachineKey.UMK_DIG_PROD_ID) & GetUniqueMachineKey(enumUniqueMachineKey.UMK_PROD_ID) 'INI Usernames encrypt password
     Private INI_PP_PWDB As String = GetUniqueMachineKey(enumUniqueMachineKey.UMK_PROD_ID) & GetUniqueMachineKey(enumUniqueMachineKey.UMK_DIG_PROD_ID) 'INI database password encrypt password

@@ -118,8 +118,11 @@ Public Class MsAccessRepairCompactDB
         '----------------------------------------------------------------------------------------
         '* test for valid filename
         Try
-            ' Only checks that the path is well formed; the result is discarded.
-            Dim sFileDrive As String = Path.GetFullPath(sSrcFilename)
+            ' Only checks that the path is well formed; the result is discarded. A blank name is
+            ' reported as blank below.
+            If sSrcFilename <> "" Then
+                Dim sFileDrive As String = Path.GetFullPath(sSrcFilename)
+            End If
         Catch xMyEx As Exception
             SSUtils.ShowError(
                 ERR_INVALID_SRC_FILE & vbCrLf & vbCrLf &
@@ -135,7 +138,7 @@ Public Class MsAccessRepairCompactDB
             Dim osFiles As New classFindFiles
             Dim osfInfo As New classFindFilesInfo
             '-- get Source file directory
-            sSrcFileDirectory = Path.GetDirectoryName(sSrcFilename)
+            If sSrcFilename <> "" Then sSrcFileDirectory = Path.GetDirectoryName(sSrcFilename)
             '* test for file existence
             If (Not File.Exists(sSrcFilename)) Then
                 If (sSrcFilename = "") Then

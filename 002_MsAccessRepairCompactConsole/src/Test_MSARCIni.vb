@@ -19,6 +19,8 @@ Module Test_MSARCIni
         ' read.
         Dim sWKUsername As String = sWGUsername
         Dim sWKPassword As String = sWGPassword
+        ' IniRead also overwrites sDBPasswordVerify, so the written DB password is kept here too.
+        Dim sDBPasswordOrig As String = sDBPassword
 
         Dim sSrcFilename As String = ""
         Dim sAtlFilenamePrefix As String = ""
@@ -72,7 +74,7 @@ Module Test_MSARCIni
                      sWkgrpInfoFile, _
                      bCheckDAO)
 
-            If sDBPassword <> sDBPassword Then _
+            If sDBPassword <> sDBPasswordOrig Then _
                 MsgBox("sDBPassword do not match!")
             If sWGUsername <> sWKUsername Then _
                 MsgBox("sWGUsername do not match!")
