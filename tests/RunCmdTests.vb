@@ -23,6 +23,15 @@ Public Class RunCmdTests
     End Sub
 
     <Fact>
+    Public Sub LaunchedCommandFileIsDeletedInModeTwo()
+        Dim sMarker = Path.Combine(m_Dir, "marker2")
+        Dim sCmd = WriteCommandFile("job2.cmd", "/c echo ran > " & sMarker)
+        Assert.Contains("Launching: [/c echo ran", Run.Program("RunCmd.exe", sCmd & " 2 0 0 1 0 0"))
+        Assert.True(WaitForFile(sMarker))
+        Assert.False(File.Exists(sCmd))
+    End Sub
+
+    <Fact>
     Public Sub EmptyCommandFileIsDeletedInModeTwo()
         Dim sCmd = WriteCommandFile("empty.cmd", "")
         Assert.Contains("Empty file:", Run.Program("RunCmd.exe", sCmd & " 2 0 0 1 0 0"))

@@ -117,7 +117,7 @@ Module RunCmd
 
                 Console.WriteLine("Empty file: " + SSUtils.Box(sCmdLine, 0, 0, "", ""))
 
-                ' Mode 2 deletes only here, when the file is empty.
+                ' Mode 2 deletes an empty file here; nothing is launched.
                 If iDeleteFile = 2 Then
 
                     File.Delete(sCmdLine)
@@ -128,13 +128,13 @@ Module RunCmd
 
                 Console.WriteLine("Launching: " + SSUtils.Box(sFileCMD, 0, 0, "", ""))
 
-                If SSUtils.OpenLocCMD(sFileCMD, bAsAdmin, bShowError, bWriteToLogFile, True) Then
+                If SSUtils.OpenLocCMD(sFileCMD, bAsAdmin, bShowError, bWriteToLogFile, True) OrElse iDeleteFile = 2 Then
 
                     Try
 
-                        ' The file is deleted only with mode 1 and only when OpenLocCMD returned
-                        ' True.
-                        If iDeleteFile = 1 Then
+                        ' Mode 1 deletes the file when OpenLocCMD returned True, mode 2 whether or
+                        ' not it did.
+                        If iDeleteFile = 1 OrElse iDeleteFile = 2 Then
 
                             File.Delete(sCmdLine)
 
