@@ -39,6 +39,15 @@ Public Class RunCmdTests
     End Sub
 
     <Fact>
+    Public Sub ReplaceStringInBinaryArrayCopiesUnmatchedBytesOnce()
+        For Each aCase In {({"acab", "ab", "X", "acX"}), ({"xya", "ab", "Z", "xya"}), ({"abcdefgxyz", "xy", "-", "abcdefg-z"}), ({"xaby", "ab", "", "xy"})}
+            Dim aSrc = Text.Encoding.UTF8.GetBytes(aCase(0))
+            Dim aOut = Global.RunCmd.SSUtils.ReplaceStringInBinaryArray(aSrc, aCase(1), aCase(2), Global.RunCmd.enumCompareType.ctUTF8)
+            Assert.Equal(aCase(3), Text.Encoding.UTF8.GetString(aOut))
+        Next
+    End Sub
+
+    <Fact>
     Public Sub NoArgumentsSaysSo()
         Assert.Contains("(1) No command line parameters!", Run.Program("RunCmd.exe", ""))
     End Sub

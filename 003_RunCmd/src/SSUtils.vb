@@ -505,10 +505,11 @@ Public Class SSUtils
             Dim iRepBufPos As Integer = 0
             Dim iDataBufPos As Integer = 0
 
-            ' Output capacity is (source length / pattern length + 1) times the replacement length
-            ' (at least 1), plus one because ReDim takes an upper bound. Example: 10 source bytes,
-            ' a 2-byte pattern and a 3-byte replacement give (5 + 1) * 3 = 18, so 19 bytes.
-            ReDim aReplaced(CInt((aSrc.Length / aFind.Length + 1) * CInt(IIf(aRep.Length <= 1, 1, aRep.Length))))
+            ' Output capacity is the larger of the source length (for few or no matches) and
+            ' (source length / pattern length + 1) times the replacement length (at least 1), plus
+            ' one because ReDim takes an upper bound. Example: 10 source bytes, a 2-byte pattern
+            ' and a 3-byte replacement give (5 + 1) * 3 = 18, so 19 bytes.
+            ReDim aReplaced(CInt(Math.Max(aSrc.Length, (aSrc.Length / aFind.Length + 1) * CInt(IIf(aRep.Length <= 1, 1, aRep.Length)))))
             Dim iReplacedBufLen As Integer = aReplaced.Length
 
             For iSourceBufPos = 0 To iSrcBufUpper
@@ -520,13 +521,14 @@ Public Class SSUtils
                     Else
                         iDataBufPos = iSourceBufPos + iFindBufPos
                         For iRepBufPos = 0 To iFindBufUpper
-                            If aSrc(iDataBufPos + iRepBufPos) <> aFind(iRepBufPos) Then
+                            If iDataBufPos + iRepBufPos > iSrcBufUpper OrElse aSrc(iDataBufPos + iRepBufPos) <> aFind(iRepBufPos) Then
                                 Exit For
                             End If
                         Next
 
                         If iRepBufPos = iFindBufUpper + 1 Then ' shazbot dicovered
                             If iRepBufLen < 1 Then
+                                iSourceBufPos = iSourceBufPos + iFindBufUpper
                                 Exit For ' can't move a zero length data blob
                             Else
                                 System.Buffer.BlockCopy(aRep, 0, aReplaced, n, iRepBufLen)
@@ -538,14 +540,20 @@ Public Class SSUtils
 
                                 Exit For
                             End If
+                        Else
+                            ' A partial match copies the current byte once and moves on.
+                            aReplaced(n) = aSrc(iSourceBufPos)
+                            n = n + 1
+                            Exit For
                         End If
                     End If
                 Next
             Next
         Catch ex As Exception
+            aReplaced = Nothing
         Finally
-            ' When no buffer was allocated (an empty pattern, or an exception before the ReDim),
-            ' the caller gets the source array itself back.
+            ' When no buffer was allocated (an empty pattern) or an exception was caught, the
+            ' caller gets the source array itself back.
             If aReplaced Is Nothing Then
                 aReplaced = aSrc
             Else
