@@ -25,7 +25,7 @@ Public Class SSUtils
 
     Public Declare Function ShellExecute Lib "shell32.dll" Alias "ShellExecuteA" (ByVal hwnd As Int32, <MarshalAs(UnmanagedType.VBByRefStr)> ByRef lpOperation As String, <MarshalAs(UnmanagedType.VBByRefStr)> ByRef lpFile As String, <MarshalAs(UnmanagedType.VBByRefStr)> ByRef lpParameters As String, <MarshalAs(UnmanagedType.VBByRefStr)> ByRef lpDirectory As String, ByVal nShowCmd As Int32) As Long
     Public Declare Function lstrlenW Lib "kernel32" (ByVal lpString As Long) As Long
-    Public Declare Function SHGetFolderPath Lib "shfolder.dll" Alias "SHGetFolderPathA" (ByVal hwndOwner As Long, ByVal nFolder As Long, ByVal hToken As Long, ByVal dwReserved As Long, ByVal lpszPath As String) As Long
+    Public Declare Function SHGetFolderPath Lib "shfolder.dll" Alias "SHGetFolderPathA" (ByVal hwndOwner As Long, ByVal nFolder As Long, ByVal hToken As Long, ByVal dwReserved As Long, ByVal lpszPath As StringBuilder) As Long
 
     Public Const STR_MSOFFICE12_INSTALLROOT As String = "SOFTWARE\Microsoft\Office\12.0\Common\InstallRoot"
     Public Const STR_MSOFFICE12_INSTALLROOT_PATH As String = "Path"
@@ -1000,7 +1000,7 @@ Public Class SSUtils
     End Function
 
     Shared Function GetFolderPath(ByRef MyHandle As IntPtr, ByVal csidl As enumCSIDL, ByVal SHGFP_TYPE As Long, ByVal bPerUserInit As Boolean, ByVal bNonAliasPIDL As Boolean, ByVal bUnverifiedPath As Boolean) As String
-        Dim sPathBuff As String = Space(MAX_LENGTH)
+        Dim sPathBuff As New StringBuilder(CInt(MAX_LENGTH))
         Dim lngOptions As Long
 
         If bPerUserInit Then
@@ -1015,7 +1015,7 @@ Public Class SSUtils
             lngOptions = lngOptions Or &H4000
         End If
 
-        Console.WriteLine(SHGetFolderPath(CType(MyHandle, Long), csidl, CType(0, Long), SHGFP_TYPE, sPathBuff.ToString))
+        Console.WriteLine(SHGetFolderPath(CType(MyHandle, Long), csidl Or lngOptions, CType(0, Long), SHGFP_TYPE, sPathBuff))
         GetFolderPath = sPathBuff.ToString().Trim
     End Function
 
