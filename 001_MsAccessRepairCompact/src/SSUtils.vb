@@ -40,7 +40,7 @@ Public Class SSUtils
 
     Public Declare Function ShellExecute Lib "shell32.dll" Alias "ShellExecuteA" (ByVal hwnd As Integer, ByVal lpOperation As String, ByVal lpFile As String, ByVal lpParameters As String, ByVal lpDirectory As String, ByVal nShowCmd As Integer) As Long
     Public Declare Function lstrlenW Lib "kernel32"  (ByVal lpString As Long) As Long
-    Public Declare Function SHGetFolderPath Lib "shfolder.dll" Alias "SHGetFolderPathA" (ByVal hwndOwner As Long, ByVal nFolder As Long, ByVal hToken As Long, ByVal dwReserved As Long, ByVal lpszPath As String) As Long
+    Public Declare Function SHGetFolderPath Lib "shfolder.dll" Alias "SHGetFolderPathA" (ByVal hwndOwner As Long, ByVal nFolder As Long, ByVal hToken As Long, ByVal dwReserved As Long, ByVal lpszPath As System.Text.StringBuilder) As Long
 
     ''' <summary>
     ''' Entries follow enumSSUtils in order, from SUCCESS at index 0 to EX_INVALID_PATH at 18, so a
@@ -1054,12 +1054,12 @@ Public Class SSUtils
     #Region "Special Directories"
 
     Public Shared Function GetFolderPath(ByRef MyHandle As IntPtr, csidl As enumCSIDL, SHGFP_TYPE As Long, bPerUserInit As Boolean, bNonAliasPIDL As Boolean, bUnverifiedPath As Boolean) As String
-        Dim sPath As String = Space(MAX_LENGTH)
+        Dim sPath As New System.Text.StringBuilder(CInt(MAX_LENGTH))
         Dim lFolderOptions As Long
         If bPerUserInit Then lFolderOptions = lFolderOptions Or &H800
         If bNonAliasPIDL Then lFolderOptions = lFolderOptions Or &H1000
         If bUnverifiedPath Then lFolderOptions = lFolderOptions Or &H4000
-        Console.WriteLine(SHGetFolderPath(CType(MyHandle, Long), CType(csidl, Long), 0, SHGFP_TYPE, sPath.ToString()))
+        Console.WriteLine(SHGetFolderPath(CType(MyHandle, Long), CType(csidl, Long) Or lFolderOptions, 0, SHGFP_TYPE, sPath))
         GetFolderPath = sPath.ToString().Trim
     End Function
 
