@@ -155,7 +155,7 @@ Public Class SSUtils
             End If
 
             If bAddStampTime Then
-                sLog = sLog & Strings.Format(Now, "hh:mm:ss:ffff") & " "
+                sLog = sLog & Strings.Format(Now, "HH:mm:ss:ffff") & " "
             End If
         End If
 
@@ -301,7 +301,7 @@ Public Class SSUtils
         Dim iMax As Integer = aString.GetUpperBound(0) + 1
         Dim i As Integer
 
-        If iMax < 0 Then
+        If iMax < 1 Then
             sStr = sStr & "No strings selected!"
         Else
             iMax = iMax - 1
@@ -423,8 +423,8 @@ Public Class SSUtils
             sStr = IO.File.ReadAllText(sFilename)
         Catch ex As Exception
             ShowErrorEx(ex, "Error occurred reading from text file: " & vbNewLine & vbNewLine & Box(sFilename), bShowMsg, bLogFileWrite, bOutputConsole)
-            ' A read failure reports EX_FILE_WRITE, so callers test for that value.
-            iRet = enumSSUtils.EX_FILE_WRITE
+            ' A read failure reports EX_FILE_READ.
+            iRet = enumSSUtils.EX_FILE_READ
         Finally
             FileTextRead = iRet
         End Try
@@ -468,7 +468,7 @@ Public Class SSUtils
             cBin = System.IO.File.ReadAllBytes(sFilename)
         Catch ex As Exception
             ShowErrorEx(ex, "Error occurred reading from binary file: " & vbNewLine & vbNewLine & Box(sFilename), bShowMsg, bLogFileWrite, bOutputConsole)
-            iRet = enumSSUtils.EX_FILE_WRITE
+            iRet = enumSSUtils.EX_FILE_READ
         Finally
             FileBinaryRead = iRet
         End Try
