@@ -81,4 +81,15 @@ Public Class WindowTests
         Assert.Contains("StartBoundary=2026-01-02T03:04:00" & Now.ToString("zzz") & vbLf, sText)
         Assert.DoesNotContain("secret pw", sText)
     End Sub
+
+    <Fact>
+    Public Sub LoopNodesListsTheFilesOfEveryFolder()
+        For Each sSub In {"a", "b", "c"}
+            File.WriteAllText(Path.Combine(Directory.CreateDirectory(Path.Combine(m_Dir, sSub)).FullName, sSub & ".txt"), "")
+        Next
+        Dim oNodes As New classNodes(), sFiles() As String = Nothing
+        oNodes.LoopNodes(m_Dir, False, True)
+        oNodes.ToStringArray(sFiles)
+        Assert.Equal({"a.txt", "b.txt", "c.txt"}, sFiles.Select(Function(s) Path.GetFileName(s)).OrderBy(Function(s) s).ToArray())
+    End Sub
 End Class

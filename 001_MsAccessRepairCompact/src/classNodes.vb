@@ -108,7 +108,6 @@ Public Class classNodes
                 End If
             Catch ex As Exception
             End Try
-            CancelSearch(True)
         End If
 
     End Sub
