@@ -92,4 +92,11 @@ Public Class WindowTests
         oNodes.ToStringArray(sFiles)
         Assert.Equal({"a.txt", "b.txt", "c.txt"}, sFiles.Select(Function(s) Path.GetFileName(s)).OrderBy(Function(s) s).ToArray())
     End Sub
+
+    <Fact>
+    Public Sub SpecialFolderStartMenuGivesTheAllUsersStartupFolder()
+        Environment.SetEnvironmentVariable("ALLUSERSPROFILE", m_Dir)
+        Dim c = Path.DirectorySeparatorChar
+        Assert.Equal(m_Dir & c & "Start Menu" & c & "Programs" & c & "Startup", SSUtilsWSH.GetSpecialFolder(True, SSUtilsWSH.SF_StartMenu, False, False))
+    End Sub
 End Class

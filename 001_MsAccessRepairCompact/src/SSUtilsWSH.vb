@@ -141,8 +141,8 @@ Public Module SSUtilsWSH
 
         Try
 
-            ' Visual Basic cases do not fall through. Only the two desktop names assign sFolder,
-            ' and every other name, matched or not, returns an empty string.
+            ' Visual Basic cases do not fall through. Only the two desktop names and StartMenu
+            ' assign sFolder, and every other name, matched or not, returns an empty string.
             Select Case sSpecialFolder
                 ' Both desktop names return the current user's desktop, and bAllUsers is not read
                 ' for them.
@@ -164,9 +164,9 @@ Public Module SSUtilsWSH
                 Case SF_StartMenu
                     ' Just setup startup folder
                     If bAllUsers Then
-                        sSpecialFolder = Environment.GetEnvironmentVariable("ALLUSERSPROFILE") & System.IO.Path.DirectorySeparatorChar & "Start Menu" & System.IO.Path.DirectorySeparatorChar & SF_Programs & System.IO.Path.DirectorySeparatorChar & SF_Startup
+                        sFolder = Environment.GetEnvironmentVariable("ALLUSERSPROFILE") & System.IO.Path.DirectorySeparatorChar & "Start Menu" & System.IO.Path.DirectorySeparatorChar & SF_Programs & System.IO.Path.DirectorySeparatorChar & SF_Startup
                     Else
-                        sSpecialFolder = My.Computer.FileSystem.SpecialDirectories.Programs & System.IO.Path.DirectorySeparatorChar & SF_Startup
+                        sFolder = My.Computer.FileSystem.SpecialDirectories.Programs & System.IO.Path.DirectorySeparatorChar & SF_Startup
                     End If
                 Case SF_Startup
                 Case SF_Templates
