@@ -155,8 +155,8 @@ Module modShellAndWait
         Dim tempShellAndWaitTerminate As String
         ShellAndWaitTerminate = False
         Try
-            'if running can close it
-            If tShellAndWait.bShellAndWaitRunning Then
+            'if running, and forced termination allowed, can close it
+            If tShellAndWait.bShellAndWaitRunning AndAlso Not tShellAndWait.bNoTerminate Then
                 tShellAndWait.tProcess.pProcess.CloseMainWindow()
                 tShellAndWait.bTerminated = True
                 tShellAndWait.dTerminated = Now
