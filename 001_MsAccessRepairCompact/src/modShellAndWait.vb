@@ -157,7 +157,7 @@ Module modShellAndWait
         Try
             'if running, and forced termination allowed, can close it
             If tShellAndWait.bShellAndWaitRunning AndAlso Not tShellAndWait.bNoTerminate Then
-                tShellAndWait.tProcess.pProcess.CloseMainWindow()
+                If Not tShellAndWait.tProcess.pProcess.CloseMainWindow() Then tShellAndWait.tProcess.pProcess.Kill()
                 tShellAndWait.bTerminated = True
                 tShellAndWait.dTerminated = Now
                 ShellAndWaitTerminate = True
