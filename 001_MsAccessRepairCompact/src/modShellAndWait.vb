@@ -137,6 +137,8 @@ Module modShellAndWait
 
         ' tidy up
         tShellAndWait.bShellAndWaitRunning = False
+        If tShellAndWait.bTerminated Then WriteLogFileTerminated(tShellAndWait)
+        WriteLogFile(tShellAndWait)
 
         Return True
 
