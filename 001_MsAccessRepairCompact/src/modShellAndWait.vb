@@ -137,6 +137,7 @@ Module modShellAndWait
 
         ' tidy up
         tShellAndWait.bShellAndWaitRunning = False
+        tShellAndWait.tProcess.pProcess.Dispose()
         If tShellAndWait.bTerminated Then WriteLogFileTerminated(tShellAndWait)
         WriteLogFile(tShellAndWait)
 
