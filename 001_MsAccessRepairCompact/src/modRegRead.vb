@@ -3,8 +3,9 @@ Option Explicit On
 
 Imports Microsoft.Win32
 ''' <summary>
-''' Every helper in this module ends in an empty On Error target, so failures never raise to the
-''' caller. They show only in the return value: Nothing for the readers and False for the writers.
+''' Every helper in this module ends in an On Error target that at most closes the open key, so
+''' failures never raise to the caller. They show only in the return value: Nothing for the
+''' readers and False for the writers.
 ''' </summary>
 Module modRegRead
 
@@ -72,6 +73,7 @@ Module modRegRead
         Exit Function
 
 vbRoutineError:
+        If K IsNot Nothing Then K.Close()
 
     End Function
 
