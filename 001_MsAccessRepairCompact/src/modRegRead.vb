@@ -242,36 +242,41 @@ vbRoutineError:
                 Dim K1 As RegistryKey
                 'UPGRADE_WARNING: Registry property Registry.ClassesRoot has a new behavior. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6BA9B8D2-2A32-4B6E-8D36-44949974A5B4"'
                 K1 = Registry.ClassesRoot.OpenSubKey(sKey, True)
-                K1.DeleteValue(sValueName)
-                K1.Close()
+                Using K1
+                    K1.DeleteValue(sValueName)
+                End Using
 
             Case HKEYS.HKEY_LOCAL_MACHINE
                 Dim K3 As RegistryKey
                 'UPGRADE_WARNING: Registry property Registry.LocalMachine has a new behavior. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6BA9B8D2-2A32-4B6E-8D36-44949974A5B4"'
                 K3 = Registry.LocalMachine.OpenSubKey(sKey, True)
-                K3.DeleteValue(sValueName)
-                K3.Close()
+                Using K3
+                    K3.DeleteValue(sValueName)
+                End Using
 
             Case HKEYS.HKEY_USERS
                 Dim K2 As RegistryKey
                 'UPGRADE_WARNING: Registry property Registry.Users has a new behavior. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6BA9B8D2-2A32-4B6E-8D36-44949974A5B4"'
                 K2 = Registry.Users.OpenSubKey(sKey, True)
-                K2.DeleteValue(sValueName)
-                K2.Close()
+                Using K2
+                    K2.DeleteValue(sValueName)
+                End Using
 
             Case HKEYS.HKEY_PERFORMANCE_DATA
                 Dim K4 As RegistryKey
                 'UPGRADE_WARNING: Registry property Registry.PerformanceData has a new behavior. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6BA9B8D2-2A32-4B6E-8D36-44949974A5B4"'
                 K4 = Registry.PerformanceData.OpenSubKey(sKey, True)
-                K4.DeleteValue(sValueName)
-                K4.Close()
+                Using K4
+                    K4.DeleteValue(sValueName)
+                End Using
 
             Case Else
                 Dim K As RegistryKey
                 'UPGRADE_WARNING: Registry property Registry.CurrentUser has a new behavior. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6BA9B8D2-2A32-4B6E-8D36-44949974A5B4"'
                 K = Registry.CurrentUser.OpenSubKey(sKey, True)
-                K.DeleteValue(sValueName)
-                K.Close()
+                Using K
+                    K.DeleteValue(sValueName)
+                End Using
 
         End Select
 
