@@ -113,12 +113,14 @@ Public Class VirtualUILibrary
         End If
 
         If Not rk Is Nothing Then
-            ' The DLL must match the process bitness; a pointer size of 8 means a 64-bit process.
-            If IntPtr.Size = 8 Then
-                Dir = CType(rk.GetValue("TargetDir_x64", Nothing), String)
-            Else
-                Dir = CType(rk.GetValue("TargetDir_x86", Nothing), String)
-            End If
+            Using rk
+                ' The DLL must match the process bitness; a pointer size of 8 means a 64-bit process.
+                If IntPtr.Size = 8 Then
+                    Dir = CType(rk.GetValue("TargetDir_x64", Nothing), String)
+                Else
+                    Dir = CType(rk.GetValue("TargetDir_x86", Nothing), String)
+                End If
+            End Using
         Else
             Dir = Nothing
         End If
