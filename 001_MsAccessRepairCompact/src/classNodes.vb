@@ -108,6 +108,9 @@ Public Class classNodes
                 End If
             Catch ex As Exception
             End Try
+            ' Only a walk without subfolders ends here; in a subfolder of a walk this would stop
+            ' the folders still to come.
+            If Not bSearchSubFolders Then CancelSearch(True)
         End If
 
     End Sub
