@@ -225,7 +225,7 @@ Public Class SSUtils
     End Function
 
     Public Shared Function GetSSUtilsFolder() As String
-        Dim python As String
+        Dim sFolder As String
         Dim i As Integer = 0
         Dim sAppPath As String = GetAppDir()
 
@@ -234,8 +234,8 @@ Public Class SSUtils
         ' "C:\Src\SSUtils\".
         i = InStrRev(sAppPath, System.IO.Path.DirectorySeparatorChar, , CompareMethod.Text)
         i = InStrRev(sAppPath, System.IO.Path.DirectorySeparatorChar, i - 1, CompareMethod.Text)
-        python = Left(sAppPath, i) & "SSUtils" & System.IO.Path.DirectorySeparatorChar
-        GetSSUtilsFolder = python
+        sFolder = Left(sAppPath, i) & "SSUtils" & System.IO.Path.DirectorySeparatorChar
+        GetSSUtilsFolder = sFolder
     End Function
 
     Public Shared Function CopyArrListToStrArr(ByRef aSource As Collections.ArrayList, ByRef sDestination() As String) As enumSSUtils
