@@ -469,9 +469,9 @@ Public Class frmMsAccessRepairCompact
     ''' the run. The form stays disabled while the run is in progress.
     ''' </summary>
     Private Sub mnFileRC_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnFileRC.Click, btnRepairCompactDB.Click
-        Dim sQueryResult As String = ""
-        Dim sQueryCl As String = ""
-        Dim sQueryClCombined As String = ""
+        Dim sFilename1 As String = ""
+        Dim sFilename2 As String = ""
+        Dim sZipFilename As String = ""
         Dim bShowMessages As Boolean = True
 
         Me.Enabled = False
@@ -512,12 +512,12 @@ Public Class frmMsAccessRepairCompact
                         End If
 
 
-                        ' AndAlso keeps MakeBackup from running after a failed workgroup check.
-                        ' The result message is shown only when MakeBackup returns True.
+                        ' AndAlso keeps BackupAndCompactDB from running after a failed workgroup
+                        ' check. The result message is shown only when it returns True.
                         If True = bContinue AndAlso True = MSARC.BackupAndCompactDB(txtSourceFilename.Text, txtDestinationFolder.Text, chkCreateBkupAfter.Checked, chkCreateZipAfter.Checked, chkUseDBPassword.Checked,
                                                txtDBPassword.Text, chkUseWkgrpSecurity.Checked, txtWkgrpInfoFile.Text, txtDBUsername.Text, txtDBUserPassword.Text,
-                                               sQueryResult, sQueryCl, sQueryClCombined, chkDateOnPrefix.Checked, bShowMessages) Then
-                            ShowRepairCompactMsg(sQueryResult, sQueryCl, sQueryClCombined, bShowMessages)
+                                               sFilename1, sFilename2, sZipFilename, chkDateOnPrefix.Checked, bShowMessages) Then
+                            ShowRepairCompactMsg(sFilename1, sFilename2, sZipFilename, bShowMessages)
                         End If
                     End If
                 End If
@@ -662,7 +662,7 @@ Public Class frmMsAccessRepairCompact
             ' D:\Data\daily.ini with data folder D:\Data becomes daily.ini. A profile stored
             ' elsewhere keeps its full path.
             sFilename2 = IniFilename.Replace(GetDataDir() & Path.DirectorySeparatorChar, "")
-            Dim xType As New TaskSchedulerEntry
+            Dim oTaskSchedulerEntry As New TaskSchedulerEntry
 
             Try
                 Dim sUsername As String
@@ -679,28 +679,28 @@ Public Class frmMsAccessRepairCompact
                 Dim sTaskArguments As String
 
                 ' init the form
-                xType.Username = GetUserName(True)
-                xType.MachineName = Environment.MachineName
-                xType.UserID = GetUserSID()
-                xType.StartTime = Date.Now
-                xType.TaskName = "MSARC " & sFilename2
-                xType.TaskDescription = "MSARC Console backup using " & Bracketed(sFilename2) & "."
+                oTaskSchedulerEntry.Username = GetUserName(True)
+                oTaskSchedulerEntry.MachineName = Environment.MachineName
+                oTaskSchedulerEntry.UserID = GetUserSID()
+                oTaskSchedulerEntry.StartTime = Date.Now
+                oTaskSchedulerEntry.TaskName = "MSARC " & sFilename2
+                oTaskSchedulerEntry.TaskDescription = "MSARC Console backup using " & Bracketed(sFilename2) & "."
                 ' The name and description are fixed by the profile, so the dialog does not let
                 ' the user edit them.
-                xType.AllowTaskName = False
-                xType.AllowTaskDescription = False
+                oTaskSchedulerEntry.AllowTaskName = False
+                oTaskSchedulerEntry.AllowTaskDescription = False
 
-                If DialogResult.OK = xType.ShowDialog() Then
-                    sUsername = xType.Username
-                    sPassword = xType.Password
-                    sUserID = xType.UserID
-                    dtStartTime = xType.StartTime
+                If DialogResult.OK = oTaskSchedulerEntry.ShowDialog() Then
+                    sUsername = oTaskSchedulerEntry.Username
+                    sPassword = oTaskSchedulerEntry.Password
+                    sUserID = oTaskSchedulerEntry.UserID
+                    dtStartTime = oTaskSchedulerEntry.StartTime
                     sStartTime = dtStartTime.ToString("yyyy-MM-ddTHH:mm:00")        ' 2015-10-01T00:00:00
                     sDateCreated = Date.Now.ToString("yyyy-MM-ddTHH:mm:ss.0000000")    ' 2015-09-01T08:45:04.851488 
                     sMsacCL = GetAppDir() & Path.DirectorySeparatorChar & "MsAccessRepairCompactConsole.exe"
-                    sMachineName = xType.MachineName
-                    sTaskName = xType.TaskName
-                    sTaskDescr = xType.TaskDescription
+                    sMachineName = oTaskSchedulerEntry.MachineName
+                    sTaskName = oTaskSchedulerEntry.TaskName
+                    sTaskDescr = oTaskSchedulerEntry.TaskDescription
 
                     sFilename = SSUtils.GetAppFullPath().Replace("MsAccessRepairCompact.exe", IniFilename.Replace("ini", "xml"))
                     XML_TS_FULL.Replace(XML_TS_DATE_CREATE, sDateCreated).Replace(XML_TS_MACHINE_NAME, sMachineName).Replace(XML_TS_USER_NAME, sUsername).
@@ -724,7 +724,7 @@ Public Class frmMsAccessRepairCompact
             End Try
 
             ' Placed after the Try, so the dialog is disposed even when creating the task threw.
-            xType.Dispose()
+            oTaskSchedulerEntry.Dispose()
         End If
     End Sub
 

@@ -38,9 +38,9 @@ Module MsAccessRepairCompactConsole
 		Dim sDBUserPassword As String = ""
 		Dim sDBUserPasswordVerify As String = ""
 
-		Dim sRepairCompactMsg As String = ""
-		Dim sOldMbs As String = ""
-		Dim sNewMbs As String = ""
+		Dim sFilename1 As String = ""
+		Dim sFilename2 As String = ""
+		Dim sZipFilename As String = ""
 
 		Dim bUseVirtualUI As Boolean = False
 
@@ -133,14 +133,14 @@ Module MsAccessRepairCompactConsole
                               sWkgrpInfoFile, _
                               sDBUsername, _
                               sDBUserPassword, _
-                              sRepairCompactMsg, _
-                              sOldMbs, _
-                              sNewMbs, _
+                              sFilename1, _
+                              sFilename2, _
+                              sZipFilename, _
                               bDateOnPrefix, _
                               bHasErrors) = True) Then
 
       ' Success path: results are shown, then a 10 second pause before exit.
-      ShowRepairCompactMsg(sRepairCompactMsg, sOldMbs, sNewMbs, bHasErrors)
+      ShowRepairCompactMsg(sFilename1, sFilename2, sZipFilename, bHasErrors)
       Console.Write(MSG_DISPLAY_PRTSCRN)
       Thread.Sleep(10000)
 
