@@ -52,14 +52,14 @@ Public Class classFindFiles
 
     Public Function FindOne(sPath As String, ByRef ffi As classFindFilesInfo,
                             Optional sFileSpec As String = "*.*") As enumSSUtils
-        Dim enum1 As enumSSUtils
-        enum1 = FindFiles(sPath, sFileSpec, True)
-        If (enum1 = enumSSUtils.SUCCESS) Then
+        Dim enumReturn As enumSSUtils
+        enumReturn = FindFiles(sPath, sFileSpec, True)
+        If (enumReturn = enumSSUtils.SUCCESS) Then
             ' SUCCESS is returned only when the list is non-empty, so index 0 exists here; on any
             ' other status ffi is left unchanged.
             ffi = CType(m_FileList(0), classFindFilesInfo)
         End If
-        Return enum1
+        Return enumReturn
 
     End Function
 
