@@ -358,7 +358,7 @@ Public Module SSUtilsSysMgmt
         Dim nI = enumUniqueMachineKey.UMK_DIG_PROD_ID
 
         ' Tries each enum value upward from UMK_DIG_PROD_ID until one gives a non-empty key or the
-        ' value exceeds 4. If all are empty, the last attempt's result is returned.
+        ' value passes UMK_MACHINE_NAME. If all are empty, the last attempt's result is returned.
         Do
             ekey = GetUniqueMachineKey(nI)
             If ekey <> "" Then
@@ -366,7 +366,7 @@ Public Module SSUtilsSysMgmt
             Else
                 nI = nI + 1
             End If
-        Loop Until nI > 4
+        Loop Until nI > enumUniqueMachineKey.UMK_MACHINE_NAME
 
         Return ekey
     End Function

@@ -162,9 +162,9 @@ Public Class MsAccessRepairCompactDB
                     lMyRetVal = osFiles.FindOne(sSrcFileDirectory,
                                                 osfInfo,
                                                 sAltFilenamePrefix & "*.mdb")
-                    ' FindOne is treated as returning 9 when nothing matches the prefix. Only .mdb
-                    ' names are searched.
-                    If (lMyRetVal = 9) Then
+                    ' FindOne returns EX_FILE_NOT_FOUND (9) when nothing matches the prefix. Only
+                    ' .mdb names are searched.
+                    If (lMyRetVal = enumSSUtils.EX_FILE_NOT_FOUND) Then
                         '-- No file(s) found
                         SSUtils.ShowError(
                             ERR_SRC_FILE_NO_EXIST2 & vbCrLf & vbCrLf &
