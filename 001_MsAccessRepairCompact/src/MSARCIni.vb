@@ -64,10 +64,10 @@ Public Class MSARCIni
         MyBase.Filename = sFilename
     End Sub
 
-    Public Sub IniRead(ByRef sSrcFilename As String, ByRef sAtlFilenamePrefix As String, ByRef sDstFolder As String, ByRef bDeleteLockFile As Boolean, ByRef bDateOnPrefix As Boolean, ByRef bCreateBackupAfter As Boolean, ByRef bCreateZipAfter As Boolean, ByRef bUseDBPassword As Boolean, ByRef sDBPassword As String, ByRef sDBPasswordVerify As String, ByRef bUseWkgrpSecurity As Boolean, ByRef sDBUsername As String, ByRef sDBUserPassword As String, ByRef sDBUserPasswordVerify As String, ByRef sWkgrpInfoFile As String, ByRef bCheckDAO As Boolean)
+    Public Sub IniRead(ByRef sSrcFilename As String, ByRef sAltFilenamePrefix As String, ByRef sDstFolder As String, ByRef bDeleteLockFile As Boolean, ByRef bDateOnPrefix As Boolean, ByRef bCreateBackupAfter As Boolean, ByRef bCreateZipAfter As Boolean, ByRef bUseDBPassword As Boolean, ByRef sDBPassword As String, ByRef sDBPasswordVerify As String, ByRef bUseWkgrpSecurity As Boolean, ByRef sDBUsername As String, ByRef sDBUserPassword As String, ByRef sDBUserPasswordVerify As String, ByRef sWkgrpInfoFile As String, ByRef bCheckDAO As Boolean)
         sSrcFilename = MyBase.ReadString("Windows App", "SourceFilename", "")
 
-        sAtlFilenamePrefix = MyBase.ReadString("Windows App", "AlternateFilenamePrefix", "")
+        sAltFilenamePrefix = MyBase.ReadString("Windows App", "AlternateFilenamePrefix", "")
 
         sDstFolder = MyBase.ReadString("Windows App", "DestinationFolder", "")
 
@@ -141,7 +141,7 @@ Public Class MSARCIni
         sDBUserPasswordVerify = sDBUserPassword
     End Sub
 
-    Public Sub IniWrite(ByVal sSrcFilename As String, ByVal sAtlFilenamePrefix As String, ByVal sDstFolder As String, ByRef bDeleteLockFile As Boolean, ByRef bDateOnPrefix As Boolean, ByVal bCreateBackupAfter As Boolean, ByVal bCreateZipAfter As Boolean, ByVal bUseDBPassword As Boolean, ByVal sDBPassword As String, ByVal bUseWkgrpSecurity As Boolean, ByVal sDBUsername As String, ByVal sDBUserPassword As String, ByVal sWkgrpInfoFile As String, ByVal bCheckDAO As Boolean)
+    Public Sub IniWrite(ByVal sSrcFilename As String, ByVal sAltFilenamePrefix As String, ByVal sDstFolder As String, ByRef bDeleteLockFile As Boolean, ByRef bDateOnPrefix As Boolean, ByVal bCreateBackupAfter As Boolean, ByVal bCreateZipAfter As Boolean, ByVal bUseDBPassword As Boolean, ByVal sDBPassword As String, ByVal bUseWkgrpSecurity As Boolean, ByVal sDBUsername As String, ByVal sDBUserPassword As String, ByVal sWkgrpInfoFile As String, ByVal bCheckDAO As Boolean)
         Dim ucDBPassword As SSUtilsCrypto = Nothing
         Dim ucDBUsername As SSUtilsCrypto = Nothing
         Dim ucDBUserPassword As SSUtilsCrypto = Nothing
@@ -181,7 +181,7 @@ Public Class MSARCIni
         End Try
 
         Write("Windows App", "SourceFilename", sSrcFilename)
-        Write("Windows App", "AlternateFilenamePrefix", sAtlFilenamePrefix)
+        Write("Windows App", "AlternateFilenamePrefix", sAltFilenamePrefix)
         Write("Windows App", "DestinationFolder", sDstFolder)
         Write("Windows App", "DeleteLockFile", IniReader.IniBool(bDeleteLockFile))
         Write("Windows App", "DateOnPrefix", IniReader.IniBool(bDateOnPrefix))
@@ -226,7 +226,7 @@ Module Test_MSARCIni
         Dim m_sDBPasswordVerify1 As String = m_sDBPassword
 
         Dim m_sSrcFilename As String = ""
-        Dim m_sAtlFilenamePrefix As String = ""
+        Dim m_sAltFilenamePrefix As String = ""
         Dim m_sDstFolder As String = ""
         Dim m_sWkgPass As String = ""
         Dim m_bDeleteLockFile As Boolean, m_bDateOnPrefix As Boolean
@@ -241,7 +241,7 @@ Module Test_MSARCIni
         m_sDBPassword = ""
         m_sDBUsername = ""
         m_sDBUserPassword = ""
-        m_msarcINI.IniRead(m_sSrcFilename, m_sAtlFilenamePrefix, m_sDstFolder, m_bDeleteLockFile, m_bDateOnPrefix, _
+        m_msarcINI.IniRead(m_sSrcFilename, m_sAltFilenamePrefix, m_sDstFolder, m_bDeleteLockFile, m_bDateOnPrefix, _
                            m_bCreateBackupAfter, m_bCreateZipAfter, m_bUseDBPassword, _
                            m_sDBPassword, m_sDBPasswordVerify, m_bUseWkgrpSecurity, _
                            m_sDBUsername, m_sDBUserPassword, m_sDBUserPasswordVerify, m_sWkgPass, m_bCheckDAO)
@@ -262,7 +262,7 @@ Module Test_MSARCIni
         m_sDBPassword = ""
         m_sDBUsername = ""
         m_sDBUserPassword = ""
-        m_msarcINI.IniRead(m_sSrcFilename, m_sAtlFilenamePrefix, m_sDstFolder, m_bDeleteLockFile, m_bDateOnPrefix, _
+        m_msarcINI.IniRead(m_sSrcFilename, m_sAltFilenamePrefix, m_sDstFolder, m_bDeleteLockFile, m_bDateOnPrefix, _
             m_bCreateBackupAfter, m_bCreateZipAfter, m_bUseDBPassword, _
             m_sDBPassword, m_sDBPasswordVerify, m_bUseWkgrpSecurity, _
             m_sDBUsername, m_sDBUserPassword, m_sDBUserPasswordVerify, m_sWkgPass, m_bCheckDAO)

@@ -96,7 +96,7 @@ Public Class MSARCIni
     ''' <param name="sWkgrpInfoFile">The workgroup information filename.</param>
     ''' <param name="bCheckDAO">Flag denoting whether the PC DAO version is checked.</param>
     Public Sub IniWrite(ByVal sSrcFilename As String, _
-                        ByVal sAtlFilenamePrefix As String, _
+                        ByVal sAltFilenamePrefix As String, _
                         ByVal sDstFolder As String, _
                         ByRef bDeleteLockFile As Boolean, _
                         ByRef bDateOnPrefix As Boolean, _
@@ -163,7 +163,7 @@ Public Class MSARCIni
 
         'Write our data out to the INI file.
         Write("Windows App", "SourceFilename", sSrcFilename)
-        Write("Windows App", "AlternateFilenamePrefix", sAtlFilenamePrefix)
+        Write("Windows App", "AlternateFilenamePrefix", sAltFilenamePrefix)
         Write("Windows App", "DestinationFolder", sDstFolder)
         ' Flags are stored in IniBool form and read back through ReadInteger, so both sides must
         ' keep that format.
@@ -186,7 +186,7 @@ Public Class MSARCIni
     ''' Read configuration options from the INI file.
     ''' </summary>
     Public Sub IniRead(ByRef sSrcFilename As String, _
-                           ByRef sAtlFilenamePrefix As String, _
+                           ByRef sAltFilenamePrefix As String, _
                            ByRef sDstFolder As String, _
                            ByRef bDeleteLockFile As Boolean, _
                            ByRef bDateOnPrefix As Boolean, _
@@ -203,7 +203,7 @@ Public Class MSARCIni
                            ByRef bCheckDAO As Boolean)
         'Read our data from the INI file.
         sSrcFilename = ReadString("Windows App", "SourceFilename", "")
-        sAtlFilenamePrefix = ReadString("Windows App", "AlternateFilenamePrefix", "")
+        sAltFilenamePrefix = ReadString("Windows App", "AlternateFilenamePrefix", "")
         sDstFolder = ReadString("Windows App", "DestinationFolder", "")
         bDeleteLockFile = IniBool(ReadInteger("Windows App", "DeleteLockFile", 0))
         bDateOnPrefix = IniBool(ReadInteger("Windows App", "DateOnPrefix", 0))

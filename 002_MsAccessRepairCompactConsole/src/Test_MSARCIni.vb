@@ -23,7 +23,7 @@ Module Test_MSARCIni
         Dim sDBPasswordOrig As String = sDBPassword
 
         Dim sSrcFilename As String = ""
-        Dim sAtlFilenamePrefix As String = ""
+        Dim sAltFilenamePrefix As String = ""
         Dim sDstFolder As String = ""
 
         Dim bDeleteLockFile As Boolean
@@ -58,7 +58,7 @@ Module Test_MSARCIni
             sWGPassword = ""
 
             .IniRead(sSrcFilename, _
-                     sAtlFilenamePrefix, _
+                     sAltFilenamePrefix, _
                      sDstFolder, _
                      bDeleteLockFile, _
                      bDateOnPrefix, _
@@ -90,7 +90,7 @@ Module Test_MSARCIni
             sWGPassword = ""
 
             .IniRead(sSrcFilename, _
-                     sAtlFilenamePrefix, _
+                     sAltFilenamePrefix, _
                      sDstFolder, _
                      bDeleteLockFile, _
                      bDateOnPrefix, _
