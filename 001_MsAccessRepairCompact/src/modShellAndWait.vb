@@ -155,7 +155,6 @@ Module modShellAndWait
     ''*
     ''*  INPUTS: tShellAndWait    Structure definition in modShellAndWait
     Public Function ShellAndWaitTerminate(ByRef tShellAndWait As udtShellAndWait) As Boolean
-        Dim tempShellAndWaitTerminate As String
         ShellAndWaitTerminate = False
         Try
             'if running, and forced termination allowed, can close it
@@ -168,10 +167,9 @@ Module modShellAndWait
             End If
         Catch
             ' log
-            tempShellAndWaitTerminate = "Forced termination in function ShellAndWaitTerminate. " & Err.Number & ", " & Err.Description
             ' On failure the error text replaces sCommand. A later log entry then shows this
             ' message in the command column instead of the program name.
-            tShellAndWait.sCommand = tempShellAndWaitTerminate
+            tShellAndWait.sCommand = "Forced termination in function ShellAndWaitTerminate. " & Err.Number & ", " & Err.Description
             tShellAndWait.bTerminated = True
             tShellAndWait.dTerminated = Now
             ShellAndWaitTerminate = False
