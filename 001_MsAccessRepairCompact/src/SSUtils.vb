@@ -65,7 +65,6 @@ Public Class SSUtils
     ''' </summary>
     Public Shared Sub ShowError(ByRef sMsg As String, Optional ByVal bShowMsgBox As Boolean = True, Optional ByVal bShowErr As Boolean = True, Optional ByVal bWriteLogFile As Boolean = False, Optional ByVal mbsMsgBoxStyle As MsgBoxStyle = MsgBoxStyle.Critical)
         Dim sMessage As String
-        Dim sLogFilename As String
 
         sMessage = sMsg
         ' Negative error numbers also get their hex form, e.g. -2147024894 appends "
@@ -533,7 +532,6 @@ Public Class SSUtils
             ' 3-byte replacement give (10 / 2 + 1) * 3 = 18, so 19 bytes; with a 1-byte
             ' replacement it is the source's 10, so 11 bytes. Finally trims this to the bytes
             ' actually written.
-            Dim iRetLen As Integer = ret.Length
 
             'compare byte values and replace each occurance of sFind with sReplace in aSrc
             For iSrcPos = 0 To iSrcMax
@@ -765,7 +763,6 @@ Public Class SSUtils
 
     'Find highest filename via arraylist
     Public Shared Function FindHighestFilenameArr(ByVal sPath As String, ByVal sFilenamePre As String, ByVal aFilenameExt As ArrayList, Optional ByVal bPrepend As Boolean = False, Optional ByVal iOffset As Integer = 0, Optional sSeparator As String = "", Optional iLen As Integer = 2, Optional iStart As Integer = 1, Optional bReserveFile As Boolean = False, Optional bShowMsgBox As Boolean = False, Optional ByVal bLogFileWrite As Boolean = False, Optional ByVal bOutputConsole As Boolean = False) As String
-        Dim ret As String
         Dim aFilenames As New ArrayList
 
         'Create arraylist of filenames
