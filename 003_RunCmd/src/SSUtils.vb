@@ -56,7 +56,7 @@ Public Class SSUtils
         End If
 
         If bShowMsgBox Then
-            MsgBox(sBoxMsg, "0" & mbsMsgBoxStyle)
+            MsgBox(sBoxMsg, MsgBoxStyle.OkOnly & mbsMsgBoxStyle)
 
             ' When a box is shown, the log is written only if bWriteLogFile is set. Without a box
             ' it is always written.
@@ -86,7 +86,7 @@ Public Class SSUtils
             bLogFileWrite = True
         Finally
             If bShowMsgBox Then
-                MsgBox(sErr, "0" & vbExclamation)
+                MsgBox(sErr, MsgBoxStyle.OkOnly & vbExclamation)
             End If
 
             ' With no box shown, the text is always logged.
@@ -502,7 +502,7 @@ Public Class SSUtils
             Dim iRepBufLen As Integer = aRep.Length
             Dim iSourceBufPos As Integer = 0
             Dim iFindBufPos As Integer = 0
-            Dim iRepBufPos As Integer = 0
+            Dim iMatchBufPos As Integer = 0
             Dim iDataBufPos As Integer = 0
 
             ' Output capacity is the larger of the source length (for few or no matches) and
@@ -510,7 +510,6 @@ Public Class SSUtils
             ' one because ReDim takes an upper bound. Example: 10 source bytes, a 2-byte pattern
             ' and a 3-byte replacement give (5 + 1) * 3 = 18, so 19 bytes.
             ReDim aReplaced(CInt(Math.Max(aSrc.Length, (aSrc.Length / aFind.Length + 1) * CInt(IIf(aRep.Length <= 1, 1, aRep.Length)))))
-            Dim iReplacedBufLen As Integer = aReplaced.Length
 
             For iSourceBufPos = 0 To iSrcBufUpper
                 For iFindBufPos = 0 To iFindBufUpper
@@ -520,13 +519,13 @@ Public Class SSUtils
                         Exit For
                     Else
                         iDataBufPos = iSourceBufPos + iFindBufPos
-                        For iRepBufPos = 0 To iFindBufUpper
-                            If iDataBufPos + iRepBufPos > iSrcBufUpper OrElse aSrc(iDataBufPos + iRepBufPos) <> aFind(iRepBufPos) Then
+                        For iMatchBufPos = 0 To iFindBufUpper
+                            If iDataBufPos + iMatchBufPos > iSrcBufUpper OrElse aSrc(iDataBufPos + iMatchBufPos) <> aFind(iMatchBufPos) Then
                                 Exit For
                             End If
                         Next
 
-                        If iRepBufPos = iFindBufUpper + 1 Then ' shazbot dicovered
+                        If iMatchBufPos = iFindBufUpper + 1 Then ' shazbot dicovered
                             If iRepBufLen < 1 Then
                                 iSourceBufPos = iSourceBufPos + iFindBufUpper
                                 Exit For ' can't move a zero length data blob
@@ -688,14 +687,14 @@ Public Class SSUtils
             Do
                 sCandidate = sRet
                 If bPrepend Then
-                    Dim sDate As String = Strings.Format(iMax, sFmt)
+                    Dim sPrefix As String = Strings.Format(iMax, sFmt)
                     ' Example with iLen 2, number 5, prefix "log" and sSeparator "_". iOffset 0
                     ' gives "05_log". iOffset 1 inserts the number into the prefix, giving
                     ' "l05og_", and the path below adds another leading separator, giving
                     ' "_l05og_".
-                    Dim sWord As String = If(iOffset = 0, sDate & sSeparator & sFilenamePre, sFilenamePre.Insert(iOffset, sDate) & sSeparator)
+                    Dim sPrepend As String = If(iOffset = 0, sPrefix & sSeparator & sFilenamePre, sFilenamePre.Insert(iOffset, sPrefix) & sSeparator)
 
-                    sRet = If(iOffset = 0, sPath & Path.DirectorySeparatorChar & sWord & "." & sFilenameExt, sPath & Path.DirectorySeparatorChar & sSeparator & sWord & "." & sFilenameExt)
+                    sRet = If(iOffset = 0, sPath & Path.DirectorySeparatorChar & sPrepend & "." & sFilenameExt, sPath & Path.DirectorySeparatorChar & sSeparator & sPrepend & "." & sFilenameExt)
                 Else
                     sRet = sPath & Path.DirectorySeparatorChar & sFilenamePre & sSeparator & Strings.Format(iMax, sFmt) & "." & sFilenameExt
                 End If
