@@ -1116,7 +1116,7 @@ Public Class SSUtils
 
     Public Shared Function GetSecondsFrom1970() As Long
         ' Uses local DateTime.Now, so the count includes the local offset from UTC.
-        GetSecondsFrom1970 = DateDiff(DateInterval.Second, CType("#1/1/1970 12:00:00 AM#", DateTime), DateTime.Now)
+        GetSecondsFrom1970 = DateDiff(DateInterval.Second, #1/1/1970 12:00:00 AM#, DateTime.Now)
     End Function
 
     #End Region

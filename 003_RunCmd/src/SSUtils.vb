@@ -1071,7 +1071,7 @@ Public Class SSUtils
 
     Shared Function GetSecondsFrom1970() As Long
         ' Now is local time, so the count includes the local offset from UTC.
-        GetSecondsFrom1970 = DateDiff(DateInterval.Second, CDate("#1/1/1970 12:00:00 AM#"), System.DateTime.Now)
+        GetSecondsFrom1970 = DateDiff(DateInterval.Second, #1/1/1970 12:00:00 AM#, System.DateTime.Now)
     End Function
 
     Shared Function GetRandomString(ByVal size As Integer, Optional bIncludeNumbers As Boolean = True) As String
