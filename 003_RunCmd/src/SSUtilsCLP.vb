@@ -24,8 +24,6 @@ Public Class SSUtilsCLP
     End Sub
 
     Public Function ParseCommandLineArgs() As Boolean
-        Dim bReturn As Boolean
-
         ' Cleared first so repeated calls never accumulate arguments.
         m_CmdLineList.Clear()
 
@@ -33,12 +31,10 @@ Public Class SSUtilsCLP
             m_CmdLineList.Add(sArg)
         Next
 
-        bReturn = CBool(IIf(m_CmdLineList.Count > 0, True, False))
-        Return bReturn
+        Return m_CmdLineList.Count > 0
     End Function
 
     Public Function ParseCommandLinePairs() As Boolean
-        Dim bOk As Boolean
         Dim sParameter As String
         Dim sValue As String
 
@@ -86,8 +82,7 @@ Public Class SSUtilsCLP
 
         End Try
 
-        bOk = CBool(IIf(m_CmdLinePairs.Count > 0, True, False))
-        Return bOk
+        Return m_CmdLinePairs.Count > 0
 
     End Function
 
@@ -184,7 +179,6 @@ NextNdx:
     ' Parses the command line args into a list.
 
     Public Function ParseCommandLineList(Optional ByVal bRemoveDelimiter As Boolean = True) As Boolean
-        Dim bOk As Boolean
         Dim ndx As Integer
 
         Try
@@ -213,8 +207,7 @@ NextNdx:
 
         End Try
 
-        bOk = CBool(IIf(m_CmdLineList.Count > 0, True, False))
-        Return bOk
+        Return m_CmdLineList.Count > 0
 
     End Function
     Public Function Exists(ByVal sParameterName As String) As Boolean
