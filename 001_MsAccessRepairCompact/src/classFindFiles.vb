@@ -102,9 +102,7 @@ Public Class classFindFiles
     End Function
 
     Public Function Count() As Integer
-        Dim nCount As Integer
-        nCount = m_FileList.Count()
-        Return nCount
+        Return m_FileList.Count()
 
     End Function
 
