@@ -79,7 +79,7 @@ Public Class classFindFiles
                 Dim sName As String = file.Name
                 Dim lSize As Long = file.Length
                 Dim dtCreated As DateTime = file.CreationTime
-                Dim ffi As Object = New classFindFilesInfo(sName, lSize, dtCreated)
+                Dim ffi As New classFindFilesInfo(sName, lSize, dtCreated)
                 m_FileList.Add(ffi)
                 ' The first match is whichever GetFiles returns first, and GetFiles does not sort.
                 If (bFirstOnly) Then
