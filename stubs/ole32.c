@@ -1,7 +1,8 @@
 /* Stand-in for ole32.dll's CoCreateInstance: these machines have no COM class registry. Mono calls
  * it for `New` on a ComImport class; it asks the managed ComStandIns.Create(clsid) in Stubs.dll
  * (already loaded, since the ComImport classes live there) for the IUnknown of a stand-in.
- * The mono executable exports the embedding functions declared here.
+ * The mono executable exports the embedding functions declared here. Mono calls it from a P/Invoke,
+ * in a GC safe region, where the runtime may not be used: the body runs in a GC unsafe region.
  * Also the tear-offs that ComStandIns.Wrap uses: Mono turns a pointer to one of its own COM-callable
  * wrappers (CCW) back into the managed object; a tear-off is the same interface at another address,
  * so Mono makes a real COM wrapper of it, which Marshal.ReleaseComObject accepts. */
@@ -23,6 +24,8 @@ MonoClass *mono_class_from_name(MonoImage *image, const char *name_space, const 
 MonoMethod *mono_class_get_method_from_name(MonoClass *klass, const char *name, int param_count);
 MonoObject *mono_runtime_invoke(MonoMethod *method, void *obj, void **params, MonoObject **exc);
 void *mono_object_unbox(MonoObject *obj);
+void *mono_threads_enter_gc_unsafe_region(void **stackdata);
+void mono_threads_exit_gc_unsafe_region(void *cookie, void **stackdata);
 
 #define REGDB_E_CLASSNOTREG ((int)0x80040154)
 #define E_FAIL ((int)0x80004005)
@@ -34,13 +37,12 @@ static void find_class(void *assembly, void *user_data)
         *klass = mono_class_from_name(mono_assembly_get_image(assembly), "", "ComStandIns");
 }
 
-int CoCreateInstance(const void *rclsid, void *outer, unsigned int context, const void *riid, void **ppv)
+static int create_instance(const void *rclsid, void **ppv)
 {
     static MonoMethod *create;
     MonoObject *exc = NULL, *ret;
     void *args[1] = { (void *)rclsid };
 
-    *ppv = NULL;
     mono_thread_attach(mono_get_root_domain());
     if (!create) {
         MonoClass *klass = NULL;
@@ -54,6 +56,17 @@ int CoCreateInstance(const void *rclsid, void *outer, unsigned int context, cons
         return E_FAIL;
     *ppv = *(void **)mono_object_unbox(ret);
     return *ppv ? 0 : REGDB_E_CLASSNOTREG;
+}
+
+int CoCreateInstance(const void *rclsid, void *outer, unsigned int context, const void *riid, void **ppv)
+{
+    void *stackdata, *cookie = mono_threads_enter_gc_unsafe_region(&stackdata);
+    int hr;
+
+    *ppv = NULL;
+    hr = create_instance(rclsid, ppv);
+    mono_threads_exit_gc_unsafe_region(cookie, &stackdata);
+    return hr;
 }
 
 /* The first two words are the CCW's own (Mono's CCW methods read the second to find their object);
